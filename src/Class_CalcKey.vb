@@ -157,6 +157,5 @@ Public Class Class_CalcKey
 
     End Function
 
-    Private Declare Function GetTickCount Lib "kernel32" () As Integer
 
 End Class

@@ -35,6 +35,7 @@ Partial Module Flash
         mFA_sDIDReadHardwareVerNum,
         mFA_sDIDReadSoftwareVerNum,
         mFA_sDIDUpdateFlashProgDateOEM As String
+    Public mFA_sDIDUpdateFlashProgDateSupplier, mFA_sDIDUpdateFlashProgDateOEMAlt As String
 
     ''' <summary>
     ''' These are request templates with a ",DID" placeholder and optionally a ",{ASCII}", ",{HEX}"
@@ -46,6 +47,15 @@ Partial Module Flash
         mFA_sCmdStrReadHardwareVerNum,
         mFA_sCmdStrReadSoftwareVerNum,
         mFA_sCmdStrReadFlashProgDateOEM As String
+    Public mFA_sCmdStrUpdateFlashProgDateSupplier, mFA_sCmdStrUpdateFlashProgDateOEM, mFA_sCmdStrUpdateFlashProgDateOEMAlt, mFA_sCmdStrManualEnrtyFingerPrintOEM As String
+    Public mFA_sProgTesterID As String
+
+    Public mFA_sCmdStrGetAllDTC, mFA_sCmdStrGetCurrentDTC, mFA_sCmdStrGetDTCCount, mFA_sCmdStrClearAllDTC As String
+    ''' <summary>
+    ''' Each mask is ",hh..." as read from the definition file, appended after the service bytes.
+    ''' </summary>
+    Public mFA_sDTCReadStatusCountMask, mFA_sDTCReadCurrentStatusMask, mFA_sDTCClearInfoByStatusMask As String
+    Public mFA_sCmdStrProgramModeAccessCode, mFA_sCmdStrExtendedModeAccessCode, mFA_sCmdStrSupplierAccessCode As String
 
     '-----------------------------------------------------------------------------------
     Private Sub GetECUVerMsg()

@@ -9,9 +9,9 @@ Partial Module Flash
     '* UDS Routine Control - Start Address
     '*****************************************************************************************************************
 
-    Private Declare Function GetTickCount Lib "kernel32" Alias "GetTickCount" () As Integer
 
     Public mFA_sCmdStrDownloadRequest As String
+    Public mFA_sCmdStrDownloadDataXfer As String
     Public mFA_sCmdStrDownloadXferExit As String
     Public mFA_bRoutineCompleted As Byte
     Public mFA_bRoutineInProgress As Byte
@@ -492,7 +492,7 @@ Partial Module Flash
         Tyear = Right$(Tyear, 4)
         Tmonth = "00" & Trim$(CStr(Month(Now)))
         Tmonth = Right$(Tmonth, 2)
-        Tday = "00" & Trim$(CStr(Day(Now)))
+        Tday = "00" & Trim$(CStr(DateAndTime.Day(Now)))
         Tday = Right$(Tday, 2)
 
         TempStr = Tyear & Tmonth & Tday
@@ -629,6 +629,28 @@ Partial Module Flash
         End Select
 
 
+    End Sub
+
+    ''' <summary>
+    ''' Fills every cell with FFFFh, the no-data mark that the segment scan, CRCs and sums rely on.
+    ''' </summary>
+    Private Sub Flash_vClearDataBuffer(ByRef Flash_abBuffer() As Integer)
+        For i As Integer = 0 To UBound(Flash_abBuffer)
+            Flash_abBuffer(i) = &HFFFF
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Each tab's file name is kept in Form1_abTabLoadAscFileName, where the tab loaders set it.
+    ''' </summary>
+    Public Sub mFA_vClearTabFN(ByVal Idx As Integer)
+        Form1.Form1_abTabLoadAscFileName(Idx) = Nothing
+    End Sub
+
+    Public Sub mFA_vClearAllTabFN()
+        For Idx As Integer = 0 To 5
+            mFA_vClearTabFN(Idx)
+        Next
     End Sub
 
     Dim Flash_abSelectedSegTabData() As Integer

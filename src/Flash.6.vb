@@ -702,9 +702,13 @@ Module Flash
     ''' There is one Integer per byte, indexed by the 24-bit offset. 65535 (FFFFh) marks an unloaded
     ''' cell and ends a block in the segment scan.
     ''' </summary>
-    Dim Flash_abTab0Buffer() As Integer
+    Dim Flash_abTab0Buffer(Flash_nPageRangeMasked + 1) As Integer ' one spare cell: the 16-bit sum reads end + 1
+    ''' <summary>
+    ''' The last row index of the 21-row tab tables and of the segment scan table.
+    ''' </summary>
+    Public Const TabDataSize As Integer = 20
     ''' <summary>
     ''' These are the start and end rows from the segment scan, ended by -1 in column 0.
     ''' </summary>
-    Public Flash_abScanSubSegTemp(,) As Integer '20081019
+    Public Flash_abScanSubSegTemp(TabDataSize, 1) As Integer '20081019
 End Module

@@ -16,17 +16,18 @@ Partial Module Flash
     Public Flash_iByteSumCSum16 As Integer
     Public Flash_iByteSumCSum8 As Integer
 
-    Public Flash_l32bitMasked As Long
+    ' The unsigned 32-bit mask as a Long (&HFFFFFFFF alone is the Integer -1).
+    Public Flash_l32bitMasked As Long = &HFFFFFFFFL
 
     ''Hex File Handler
     ''' <summary>
     ''' Element 0 holds the data byte count, 1..count the bytes, count+1 the record checksum.
     ''' </summary>
-    Dim Flash_iHexStrData() As Integer
+    Dim Flash_iHexStrData(257) As Integer
     ''' <summary>
     ''' Element 0 holds the data byte count, elements 1 onward the bytes.
     ''' </summary>
-    Dim Flash_iS19StrData() As Integer
+    Dim Flash_iS19StrData(256) As Integer
 
     Private Function Flash_vExtractHexStr(ByVal H As String) As Boolean
         Dim i As Integer
@@ -129,6 +130,50 @@ Partial Module Flash
         Else
             Return (False)
         End If
+    End Function
+    ''' <summary>
+    ''' The Intel HEX twin of Flash_vLoadS19File: indexes 0 to 5 load into the Tab0 buffer. Records
+    ''' 00 (data), 01 (end), 02 (segment base x16) and 04 (linear base, upper 16 bits) are used; 03
+    ''' and 05 are ignored. A bad record stops the load with False, as does a file that can't be
+    ''' read or holds no data.
+    ''' </summary>
+    Public Function Flash_vLoadIntelHexFile(ByVal Idex As Integer, ByVal FN As String) As Boolean
+        Dim H As String
+        Dim iBaseAddr As Integer = 0
+        Dim boData As Boolean = False
+        If (Idex < 0) Or (Idex > 5) Then Return (False)
+        ' Start is set to FFFFFFFFh (the highest masked value) and End to 0, so Flash_vFillBuffer
+        ' moves both to the first data byte.
+        Flash_iDataAddrStart = -1
+        Flash_iDataAddrEnd = 0
+        Try
+            For Each H In System.IO.File.ReadAllLines(FN)
+                H = Trim(H)
+                If (H = "") Then Continue For
+                ' The validity check reports a bad record; Flash_vExtractHexStr then splits it.
+                If (Flash_boCheckIntelHexStrValidity(H) = False) OrElse (Flash_vExtractHexStr(H) = False) Then Return (False)
+                Select Case Flash_iHexExtendCtrlCode
+                    Case 0
+                        Flash_vFillBuffer(Flash_abTab0Buffer, iBaseAddr, Flash_iHexStrAddr)
+                        If (Flash_iHexStrData(0) > 0) Then boData = True
+                    Case 1
+                        Exit For
+                    Case 2
+                        iBaseAddr = (Flash_iHexStrData(1) * 256 + Flash_iHexStrData(2)) * 16
+                    Case 4
+                        iBaseAddr = (Flash_iHexStrData(1) * 256 + Flash_iHexStrData(2)) << 16
+                End Select
+            Next
+        Catch ex As Exception
+            Form1.DisplayStr("Warning: Cannot load " & FN & ": " & ex.Message)
+            Return (False)
+        End Try
+        If (boData = False) Then
+            Form1.DisplayStr("Warning: No data found in " & FN)
+            Return (False)
+        End If
+        Flash_vScanSegmentBlocks(Flash_abTab0Buffer, Flash_iDataAddrStart, Flash_iDataAddrEnd)
+        Return (True)
     End Function
     Public Sub Flash_vUpdateCSumValues(ByVal st As Integer, ByVal ed As Integer)
         Flash_vUpdateTabSegment(Flash_abTab0Buffer, st, ed)

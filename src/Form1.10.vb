@@ -18,12 +18,15 @@ Partial Public Class Form1
     Public sjw As Int32
     Public noOfSample As Int32
     Public hardwareChannel As Int32
+    Public sample As String
+    Public BaudrateIdx As Integer
+    Public SamplingPointIdx As Integer
+    Public SJWIdx As Integer
     Public boScriptIsActive As Boolean
     Private wCalcKey As Integer
 
 #Region "TICK COUNT API STUFF"
 
-    Private Declare Function GetTickCount Lib "kernel32" () As Integer
     Private lTickCountRef As Long
 
 #End Region

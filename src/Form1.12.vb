@@ -8,6 +8,7 @@ Partial Public Class Form1
 
     Private ScriptDataVal() As Int32
     Private ScriptDataNameOriginal() As String
+    Private ScriptDataName() As String
 
     Private Function SpaceOutCommandStr(ByVal D As String) As String
         Dim S As String
@@ -158,6 +159,19 @@ Partial Public Class Form1
             End If
         Next
 
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' High-resolution counter and its ticks per second, over Stopwatch.
+    ''' </summary>
+    Private Function QueryPerformanceCounter(ByRef Count As ULong) As Boolean
+        Count = CULng(Stopwatch.GetTimestamp())
+        Return True
+    End Function
+
+    Private Function QueryPerformanceFrequency(ByRef Freq As ULong) As Boolean
+        Freq = CULng(Stopwatch.Frequency)
         Return True
     End Function
 

@@ -21,6 +21,11 @@ Partial Public Class Form1
 
     Public DLLFileOpenDirectory As String
     Public DLLKeyFileName As String
+    Public FlashHexFileFolder As String
+    Public BootLoaderCmdSeqFolder As String
+    Public BootloaderCmdSeqFileName As String
+    Public Form1_boBLDataSizeCountFrom1 As Boolean
+    Public Form1_iBLDataSizeCountFrom0_1 As Integer
     Public S19Folder As String
   
     Public TabControlTabIdx As Integer 'Tab Control Tab index (0 to 4) on Tab Leader. i.e. Bootloader, Calibration, ... for tab name and related data sets..
@@ -38,7 +43,6 @@ Partial Public Class Form1
     ''' </summary>
     Private Const nConstantSize As Integer = 31
 
-    Private Declare Function GetTickCount Lib "kernel32" () As Integer
     
 #Region " Windows Form Designer generated code "
 

@@ -24,6 +24,7 @@ Partial Public Class Form1
     Public Form1_iTabPageTotalCRC As Integer
     Public Form1_iTabPageCRCType As Integer
     Public Form1_abCRCPolyInfo(,) As String
+    Public Form1_sCRCStartup As String
 
     Private Sub lblSupplierAccessCodeView_MouseDown(sender As Object, e As MouseEventArgs) Handles lblSupplierAccessCodeView.MouseDown
         ' Assigning "" converts to Chr(0), which shows the text plainly while the mouse is held

@@ -114,6 +114,22 @@ Partial Public Class Form1
         'Add any initialization after the InitializeComponent() call
     End Sub
 
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'Backup of the data layer's settings, kept by UDS_Data_Layer while another definition is in use.
+    Public Bkup_UDS_iTesterTxID As UInt32
+    Public Bkup_UDS_iTesterTxIDAlt As UInt32
+    Public Bkup_UDS_iTesterRxID As UInt32
+    Public Bkup_Tester_Present As Integer
+    Public Bkup_SeperateTime As Integer
+    Public Bkup_UDS_iReqCorrRxRespPendWaitTime As Integer
+    Public Bkup_UDS_iReqCorrRxRespPendWaitTimeStd As Integer
+    Public Bkup_UDS_iReqCorrRxRespPendWaitTimeExt As Integer
+    Public Bkup_UDS_iDefaultDownloadDataXferSize As Integer
+    Public Bkup_SecurityFunction As Boolean
+    Public Bkup_UDS_abDiag_Mode As ArrayList
+
     'Form overrides dispose to clean up the component list.
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
         If disposing Then

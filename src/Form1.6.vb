@@ -10,6 +10,7 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
     Public WithEvents BTN_ResetECU As System.Windows.Forms.Button
+    Private boFormCloseWithoutSave As Boolean
 
     Private Sub Form1_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 

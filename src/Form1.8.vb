@@ -14,6 +14,10 @@ Partial Public Class Form1
 
     Dim UDS_Diag_INI_File_Name As String
     Dim UDS_Diag_Button As Boolean
+    Private UDS_Diag_Command As ArrayList
+    Private UDS_Diag_Is_5Baud As Boolean
+    Private UDS_Diag_Is_Fast As Boolean
+    Private UDS_Diag_Comm_IsStarted As Boolean
 
     Public isOnline As Boolean
 
@@ -24,10 +28,22 @@ Partial Public Class Form1
     ''' </summary>
     Public frm1_abDirectCmdBuffer() As Integer
     Public frm1_abRxBufTemp As Byte()
+    Public frm1_abRdEEMemBuffer As Byte()
+    Public frm1_abWrtEEMemBuffer As Byte()
+    Public UDS_abSupplierAccessCode As Byte()
+    Public UDS_abDTCStatus As String()
+    Public UDS_iRxDataLen As Integer
     Public InitFileSaveDirectory As String
     Public UDSWorkFolder As String
+    Public UDS_nVersion As String
+    Public RootDir As String
+    Public UDSDatFileName As String
+    Public fileDeviceDataDir As String
 
     Public TxReplyStr As String
+    Public TxReplyStrLast As String = ""
+    Public UDS_sNakExtraTxt As String = ""
+    Private Strip_Command As String
 
     ' ~~~~ Entry for UDS Basic Option Label ~~~~
     Private Sub UDS_vFillOptionData(ByVal p As Integer, ByVal Data As String, ByVal DL As Integer)

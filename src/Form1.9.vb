@@ -13,6 +13,7 @@ Partial Public Class Form1
 
     Public InitFileOpenDirectory As String
     Public InitFileName As String
+    Public EEFileOpenDirectory As String
 
     ''' <summary>
     ''' Suppress-positive-response bit of a UDS sub-function byte.

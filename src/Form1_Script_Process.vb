@@ -7,7 +7,15 @@ Partial Public Class Form1
     Dim ScriptConstantVal() As Integer
     Dim ScriptECUAddrName() As String
     Dim ScriptECUAddrVal() As Integer
+    Dim ScriptConstantNameOriginal() As String
+    Dim ScriptECUAddrNameOriginal() As String
     Public boScriptActive As Boolean
+    Private boScriptFileSaveReady As Boolean
+    Private boShowCommandStrAll As Boolean
+    Private boShowCommandStrTx As Boolean
+    Private boShowCommandStrRx As Boolean
+    Private ReplyDataMatchCount As Integer
+    Private ReplyDataNotMatchCount As Integer
     '===================================================================================================================================================================
     Private Function FRM1_sExtractFormula(ByRef receive_msg() As Byte, ByVal bStrtPos As Integer, ByVal sF As String, ByVal boInclName As Boolean) As String
         Dim iPos, i, iStartByte, iLength, ii, grplen, P1 As Integer

@@ -1,7 +1,12 @@
 Option Strict Off
 Option Explicit On
 Module Module_EE_Data
-    Declare Function GetTickCount Lib "kernel32" () As Integer
+    ''' <summary>
+    ''' Milliseconds since start-up, wrapping like the Windows tick count; the one tick source of the program.
+    ''' </summary>
+    Public Function GetTickCount() As Integer
+        Return Environment.TickCount
+    End Function
 
     Const nColSize As Integer = 11
     Const nRowSize As Integer = 256
