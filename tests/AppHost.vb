@@ -1,0 +1,110 @@
+Imports System.Collections.Concurrent
+Imports System.Reflection
+Imports System.Threading
+Imports WT_UDS_CAN_Diagnostic_Tool
+
+''' <summary>
+''' Runs the program on an STA thread of its own exactly as Form1.Main does (Application.Run of the
+''' My.Forms default instance) in a work folder holding the files CheckSystemEssential asks for,
+''' and answers its modal dialogs: a Timer on that thread keeps ticking inside their message loops.
+''' </summary>
+Public Class AppHost
+    Implements IDisposable
+
+    ''' <summary>Paths to pick in the next file dialogs; an empty queue or Nothing cancels.</summary>
+    Public ReadOnly FileAnswers As New ConcurrentQueue(Of String)
+    ''' <summary>Button indexes for the next message boxes; an empty queue presses the first.</summary>
+    Public ReadOnly MessageAnswers As New ConcurrentQueue(Of Integer)
+    ''' <summary>The text of every message box shown, in order.</summary>
+    Public ReadOnly Messages As New ConcurrentQueue(Of String)
+    Public ReadOnly WorkDir As String
+    Public Form As Form1
+    Private ReadOnly shown As New ManualResetEventSlim(False)
+    Private ReadOnly uiThread As Thread
+
+    Public Sub New(ByVal workDir As String, Optional ByVal answers() As String = Nothing)
+        Me.WorkDir = workDir
+        Directory.CreateDirectory(workDir)
+        For Each f In {"canlibCLSNET.dll", "MathsFormula.dll", "EULA Full 101101 General.rtf"}
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, f), Path.Combine(workDir, f), True)
+        Next
+        If answers IsNot Nothing Then
+            For Each a In answers
+                FileAnswers.Enqueue(a)
+            Next
+        End If
+        Environment.CurrentDirectory = workDir
+        uiThread = New Thread(AddressOf Run)
+        uiThread.SetApartmentState(ApartmentState.STA)
+        uiThread.IsBackground = True
+        uiThread.Start()
+        If Not shown.Wait(60000) Then Throw New TimeoutException("Form1 did not start")
+    End Sub
+
+    Private Sub Run()
+        Dim t As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler t.Tick, AddressOf AnswerDialogs
+        t.Start()
+        Form = WT_UDS_CAN_Diagnostic_Tool.My.MyProject.Forms.Form1
+        AddHandler Form.Shown, Sub() shown.Set()
+        Application.Run(Form)
+        t.Stop()
+        shown.Set()
+    End Sub
+
+    Private Shared Function Field(ByVal o As Object, ByVal name As String) As Object
+        Dim t As Type = o.GetType()
+        Do Until t Is Nothing
+            Dim f = t.GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance)
+            If f IsNot Nothing Then Return f.GetValue(o)
+            t = t.BaseType
+        Loop
+        Return Nothing
+    End Function
+
+    Private Sub AnswerDialogs(sender As Object, e As EventArgs)
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
+            If Not f.Visible Then Continue For
+            Select Case f.GetType().Name
+                Case "DialogForm"
+                    Dim dialog = Field(f, "owner")
+                    If Not TypeOf dialog Is FileDialog Then Continue For
+                    Dim answer As String = Nothing
+                    FileAnswers.TryDequeue(answer)
+                    If answer Is Nothing Then
+                        CType(Field(dialog, "cancelButton"), Button).PerformClick()
+                    Else
+                        CType(Field(dialog, "fileNameComboBox"), ComboBox).Text = answer
+                        CType(Field(dialog, "openSaveButton"), Button).PerformClick()
+                    End If
+                Case "MessageBoxForm"
+                    Messages.Enqueue(CStr(Field(f, "msgbox_text")))
+                    Dim index As Integer = 0
+                    MessageAnswers.TryDequeue(index)
+                    CType(Field(f, "buttons"), Button())(index).PerformClick()
+            End Select
+        Next
+    End Sub
+
+    ''' <summary>Runs action on the program's thread and returns when it is done.</summary>
+    Public Sub Ui(ByVal action As Action)
+        Form.Invoke(action)
+    End Sub
+
+    Public Function Ui(Of T)(ByVal func As Func(Of T)) As T
+        Return CType(Form.Invoke(func), T)
+    End Function
+
+    ''' <summary>Lets the program's thread run queued work (timers, BeginInvoke) for a while.</summary>
+    Public Sub Pump(ByVal ms As Integer)
+        Thread.Sleep(ms)
+        Ui(Sub() Application.DoEvents())
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If uiThread.IsAlive Then
+            Form.BeginInvoke(New Action(Sub() Form.Close()))
+            uiThread.Join(30000)
+        End If
+    End Sub
+End Class
