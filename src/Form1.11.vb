@@ -88,8 +88,8 @@ Partial Public Class Form1
 
         If OpenFileDialogEE.ShowDialog = Windows.Forms.DialogResult.OK Then
             strFileName = OpenFileDialogEE.FileName
-            'Get for the last "\" to separate the directory from the filename
-            m = strFileName.LastIndexOf("\")
+            'Get the last path separator to separate the directory from the filename
+            m = strFileName.LastIndexOf(IO.Path.DirectorySeparatorChar)
             ScriptCmdStrOpenDirectory = Mid$(strFileName, 1, m)  'strip off the filename and pass it as next directory
             ScriptCmdStrFileName = Mid$(strFileName, m + 2)
         Else

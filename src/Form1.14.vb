@@ -119,7 +119,7 @@ Partial Public Class Form1
         'Extract S19 file actual folder name from dialog file name (in case the selected S19 file name has path name but we read it directly)
         Dim nIdx As Integer = Len(sFN)
         For nIdx = nIdx To 1 Step -1      'Read one character data at a time, from bottom (the file name) and trace backward to the top..
-            If (Mid(sFN, nIdx, 1) = "\") Then
+            If (Mid(sFN, nIdx, 1) = IO.Path.DirectorySeparatorChar) Then
                 Exit For
             End If
         Next
@@ -162,7 +162,7 @@ Partial Public Class Form1
 
         End If
 
-        nPos = sDLLFNOriginal.LastIndexOf("\")
+        nPos = sDLLFNOriginal.LastIndexOf(IO.Path.DirectorySeparatorChar)
         ' LastIndexOf returns -1 when there is no backslash, and Substring(0, Len) then keeps the
         ' whole name. So the Else branch is reached only for a backslash at index 0. Example:
         ' "C:\a\k.dll" gives nPos 4 and Substring(5, 5) = "k.dll".
@@ -220,7 +220,7 @@ Partial Public Class Form1
 
         ' The name is taken again from the source path, so messages name the source file even if a
         ' different name was chosen in the save dialog.
-        nPos = sDLLFNOriginal.LastIndexOf("\")
+        nPos = sDLLFNOriginal.LastIndexOf(IO.Path.DirectorySeparatorChar)
         If (nPos <> 0) Then
 
             sDLLFN = sDLLFNOriginal.Substring(nPos + 1, Len(sDLLFNOriginal) - nPos - 1)
@@ -325,7 +325,7 @@ Partial Public Class Form1
         Dim sDLLFN As String
         Dim nPos As Integer
 
-        nPos = FN.LastIndexOf("\")
+        nPos = FN.LastIndexOf(IO.Path.DirectorySeparatorChar)
 
         If (nPos <> 0) Then
 

@@ -440,7 +440,7 @@ Partial Public Class Form1
         If sFullName <> "" Then
             ' LastIndexOf is zero-based and Mid one-based: "C:\logs\a.log" gives index 7, path
             ' "C:\logs" and name "a.log".
-            slashIdx = sFullName.LastIndexOf("\")
+            slashIdx = sFullName.LastIndexOf(IO.Path.DirectorySeparatorChar)
             sFilePath = Mid(sFullName, 1, slashIdx)
             sFileName = Mid(sFullName, slashIdx + 2)
         Else
@@ -464,7 +464,7 @@ Partial Public Class Form1
             Return False
         End If
         ScriptFileSaveName = sFullName
-        slashIdx = sFullName.LastIndexOf("\")
+        slashIdx = sFullName.LastIndexOf(IO.Path.DirectorySeparatorChar)
         sFilePath = Mid(sFullName, 1, slashIdx)
         sFileName = Mid(sFullName, slashIdx + 2)
         ' FileMode.Create overwrites an existing file; only the header is written here, and Close

@@ -133,7 +133,7 @@ Partial Public Class Form1
         ' existing one is never replaced.
         If System.IO.File.Exists(UDSDatFileName) = False Then
             'copy file from application folder to UDSWorkFolder    
-            tempBuf = CurDir() + "\" + "OBRETIX-2018 UDS Utilities.dat"
+            tempBuf = CurDir() + IO.Path.DirectorySeparatorChar + "OBRETIX-2018 UDS Utilities.dat"
             If System.IO.File.Exists(tempBuf) = True Then
                 System.IO.File.Copy(tempBuf, UDSDatFileName)
             End If

@@ -598,7 +598,7 @@ Partial Public Class Form1
             MyStreamWriter.Close()
             ' Keeps only the folder part. It becomes the next initial directory and is written to
             ' lastsavedirectory_UDS.txt.
-            InitFileSaveDirectory = oSaveFileDialog.FileName.Substring(0, oSaveFileDialog.FileName.LastIndexOf("\"))
+            InitFileSaveDirectory = oSaveFileDialog.FileName.Substring(0, oSaveFileDialog.FileName.LastIndexOf(IO.Path.DirectorySeparatorChar))
             If Directory.Exists(UDSWorkFolder + "\UDS-2018") = False Then
                 Directory.CreateDirectory(UDSWorkFolder + "\UDS-2018")
             End If

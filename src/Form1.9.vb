@@ -264,7 +264,7 @@ Partial Public Class Form1
             cmdStr = OpenFileDialog1.FileName
             ' LastIndexOf is zero-based and Mid is one-based. For C:\cfg\a.ini the backslash is at
             ' 6, giving the directory C:\cfg and the name a.ini.
-            PathLength = cmdStr.LastIndexOf("\")
+            PathLength = cmdStr.LastIndexOf(IO.Path.DirectorySeparatorChar)
             InitFileOpenDirectory = VB.Mid(cmdStr, 1, PathLength)
             InitFileName = VB.Mid(cmdStr, PathLength + 2)
 

@@ -273,7 +273,7 @@ Public Class Form2
         If BLCmdSeqFN <> "" Then
             ' LastIndexOf is zero based, so this length keeps the folder without its trailing
             ' backslash.
-            strPrevPath = Mid(BLCmdSeqFN, 1, BLCmdSeqFN.LastIndexOf("\"))
+            strPrevPath = Mid(BLCmdSeqFN, 1, BLCmdSeqFN.LastIndexOf(IO.Path.DirectorySeparatorChar))
         End If
 
         If strPrevPath = "" Then
@@ -584,7 +584,7 @@ Public Class Form2
 
         strPrevPath = ""
         strCurPath = ""
-        strPrevPath = fn.LastIndexOf("\")
+        strPrevPath = fn.LastIndexOf(IO.Path.DirectorySeparatorChar)
         If strPrevPath = "" Then
             strCurPath = CurDir()
         Else
@@ -615,7 +615,7 @@ Public Class Form2
         strCurPath = ""
         ' Example: "D:\seq\a.fcs" gives pos 6, folder "D:\seq", a name starting at 1-based
         ' position 8, and length 12 - 8 + 1 = 5, which is "a.fcs".
-        Dim pos As Integer = fn.LastIndexOf("\")
+        Dim pos As Integer = fn.LastIndexOf(IO.Path.DirectorySeparatorChar)
         Dim length As Integer
 
         ' With no backslash the suggested name stays empty and the dialog opens in the current
@@ -655,7 +655,7 @@ Public Class Form2
         strPrevPath = ""
         strCurPath = ""
         ' Same split as in Form2_vSaveAutoCmdSeq, but the dialog is always shown.
-        Dim pos As Integer = fn.LastIndexOf("\")
+        Dim pos As Integer = fn.LastIndexOf(IO.Path.DirectorySeparatorChar)
         Dim length As Integer
 
         If pos = -1 Then
@@ -812,7 +812,7 @@ Public Class Form2
             ' Example: "C:\dir\app.s19" gives 6, so the name starts at position 8 and is 14 - 8 +
             ' 1 = 7 chars, "app.s19", with title "Data Tab0:app.s19". With no backslash, -1 + 2 =
             ' 1, so the whole string is kept.
-            length = D.LastIndexOf("\")
+            length = D.LastIndexOf(IO.Path.DirectorySeparatorChar)
             If length = 0 Then
                 Dname = D
             Else

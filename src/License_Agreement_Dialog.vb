@@ -11,7 +11,7 @@ Public Class License_Agreement_Dialog
 
     Private Sub License_Agreement_Dialog_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' The agreement file must sit directly in Form1.RootDir under this exact name.
-        Dim str As String = Form1.RootDir + "\" + "EULA Full 101101 General.rtf"
+        Dim str As String = Form1.RootDir + IO.Path.DirectorySeparatorChar + "EULA Full 101101 General.rtf"
 
         ' Replaces the title set in the designer.
         Me.Text = "End User License Agreement"

@@ -86,7 +86,7 @@ Module Module_EE_Data
         End If
 
         ' Remembers the folder so the next dialog opens there.
-        Form1.EEFileOpenDirectory = FN.Substring(0, FN.LastIndexOf("\"))
+        Form1.EEFileOpenDirectory = FN.Substring(0, FN.LastIndexOf(IO.Path.DirectorySeparatorChar))
 
         '------------------------------------------------------------------------------------
         ClearEEDataBuffer()
