@@ -95,6 +95,26 @@ Public Class AppHost
         Return CType(Form.Invoke(func), T)
     End Function
 
+    ''' <summary>
+    ''' Starts click on the program's thread without waiting for it, and returns the modal form of
+    ''' type T that it opens; the test then works that form through Ui and closes it.
+    ''' </summary>
+    Public Function ShowModal(Of T As Form)(ByVal click As Action) As T
+        Form.BeginInvoke(click)
+        For i = 1 To 300
+            ' Ready once it is the top form twice in a row: a message box shown from its Load
+            ' handler runs its own loop (where this check also runs) before Load goes on.
+            Dim found = Ui(Function() TopForm())
+            Thread.Sleep(200)
+            If TypeOf found Is T AndAlso found Is Ui(Function() TopForm()) Then Return CType(found, T)
+        Next
+        Throw New TimeoutException(GetType(T).Name & " did not open")
+    End Function
+
+    Private Shared Function TopForm() As Form
+        Return Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible)
+    End Function
+
     ''' <summary>Lets the program's thread run queued work (timers, BeginInvoke) for a while.</summary>
     Public Sub Pump(ByVal ms As Integer)
         Thread.Sleep(ms)
@@ -102,9 +122,13 @@ Public Class AppHost
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If uiThread.IsAlive Then
-            Form.BeginInvoke(New Action(Sub() Form.Close()))
-            uiThread.Join(30000)
-        End If
+        ' Closes the top form until the program's thread ends: open dialogs first, then Form1.
+        For i = 1 To 100
+            If uiThread.Join(300) Then Exit For
+            Try
+                Form.BeginInvoke(New Action(Sub() TopForm()?.Close()))
+            Catch ex As InvalidOperationException
+            End Try
+        Next
     End Sub
 End Class
