@@ -148,7 +148,7 @@ Partial Public Class Form1
 ' A parse error resets the box to "0000" and skips the data layer update.
 err:    TB_TesterRxID.Text = "0000"
     End Sub
-    Private Sub TB_TesterTxID_KeyDown(sender As Object, e As KeyEventArgs)
+    Private Sub TB_TesterTxID_KeyDown(sender As Object, e As KeyEventArgs) Handles TB_TesterTxID.KeyDown
         On Error GoTo err
         If e.KeyCode = Keys.Enter Then
             Dim sAddr As String

@@ -460,9 +460,9 @@ Partial Public Class Form1
         DirectCmdStrIdx = 0
         DirectCmdScText = 0
 
-        ' The menu item reads "Online" while the network is offline, so this text means no command
-        ' can go out.
-        If OnlineToolStripMenuItem.Text = "Online" Then
+        ' The menu item reads "Online 在线" while the network is offline, so this text means no
+        ' command can go out.
+        If OnlineToolStripMenuItem.Text = "Online 在线" Then
             RichTextBox_Result.AppendText("Warning: CAN network is not On Line --> Service Aborted!!" + ControlChars.NewLine)
             Exit Sub
         End If

@@ -63,22 +63,16 @@ Partial Public Class Form1
             If optTesterPresentWithResp.Checked Then
                 lblTesterPresentProgress.Visible = False
 
-                ' With frame display on, this branch only prints the frame text; the request is
-                ' sent only when display is off.
-                If (CB_Show_CAN.Checked) Then
-                    RichTextBox_Result.AppendText(Get_OutGoing_Can_Msg(abTX))
-                Else
-                    RichTextBox_Result.AppendText("Tester Present with Response")
+                ' SendCmdString shows the CAN frame itself when frame display is on.
+                RichTextBox_Result.AppendText("Tester Present with Response")
 
-                    ' Length 2, service 0x3E, sub-function 0x00: the unit answers with a positive
-                    ' response.
-                    frm1_abDirectCmdBuffer(0) = &H2
-                    frm1_abDirectCmdBuffer(1) = &H3E
-                    frm1_abDirectCmdBuffer(2) = &H0
-                    UDS_Diag_Button = True
-                    SendCmdString()
-
-                End If
+                ' Length 2, service 0x3E, sub-function 0x00: the unit answers with a positive
+                ' response.
+                frm1_abDirectCmdBuffer(0) = &H2
+                frm1_abDirectCmdBuffer(1) = &H3E
+                frm1_abDirectCmdBuffer(2) = &H0
+                UDS_Diag_Button = True
+                SendCmdString()
 
             ElseIf optTesterPresentNoResp.Checked Then
                 lblTesterPresentProgress.Visible = True
