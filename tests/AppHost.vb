@@ -1,8 +1,3 @@
-Imports System.Collections.Concurrent
-Imports System.Reflection
-Imports System.Threading
-Imports WT_UDS_CAN_Diagnostic_Tool
-
 ''' <summary>
 ''' Runs the program on an STA thread of its own exactly as Form1.Main does (Application.Run of the
 ''' My.Forms default instance) in a work folder holding the files CheckSystemEssential asks for,
@@ -113,6 +108,37 @@ Public Class AppHost
 
     Private Shared Function TopForm() As Form
         Return Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible)
+    End Function
+
+    ''' <summary>
+    ''' Goes online the way MenuItem2_Click does once Check_Device has passed, through the program's
+    ''' own members: the check itself refuses the stand-in device and stays in force.
+    ''' </summary>
+    Public Sub GoOnline()
+        Ui(Sub()
+               ActivateCAN(Form.hardwareChannel, Form.baudrate, Form.tseg1, Form.tseg2, Form.sjw, Form.noOfSample)
+               Flush_Receive_Queue()
+               Form.OnlineToolStripMenuItem.Text = "Offline 离线"
+               Form.MI_HardwareSetting.Enabled = False
+               Form.isOnline = True
+               Flash.Flash_vDownloadInit()
+               Form.TimerDownloadOp.Interval = 50
+               Form.TimerDownloadOp.Enabled = True
+               GetType(Form1).GetMethod("EnableButton", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Form, {True})
+           End Sub)
+    End Sub
+
+    ''' <summary>Picks an item as a user does, which raises SelectionChangeCommitted.</summary>
+    Public Sub Pick(ByVal combo As ComboBox, ByVal index As Integer)
+        Ui(Sub()
+               combo.SelectedIndex = index
+               GetType(ComboBox).GetMethod("OnSelectionChangeCommitted", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(combo, {EventArgs.Empty})
+           End Sub)
+    End Sub
+
+    ''' <summary>The log panel's text.</summary>
+    Public Function Log() As String
+        Return Ui(Function() Form.RichTextBox_Result.Text)
     End Function
 
     ''' <summary>Lets the program's thread run queued work (timers, BeginInvoke) for a while.</summary>

@@ -1,5 +1,3 @@
-Imports WT_UDS_CAN_Diagnostic_Tool
-
 ''' <summary>Hardware setting dialog, About, EULA, settings kept between starts (issue 3).</summary>
 Public Class SettingTests
     Private Const SettingsFile As String = "C:\ProgramData\OBRETIX\UDS-2018\OBRETIX-2018 UDS Utilities.dat"

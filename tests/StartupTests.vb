@@ -1,5 +1,3 @@
-Imports WT_UDS_CAN_Diagnostic_Tool
-
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 Public Class StartupTests
