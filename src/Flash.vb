@@ -180,8 +180,8 @@ Partial Module Flash
     End Sub
     Private Sub Flash_vUpdateTabSegment(ByRef Flash_abBuffer() As Integer, ByVal DataAddrStart As Integer, ByVal DataAddrEnd As Integer)
         Dim S As String
-        ' A one-address range (end = start) also returns, leaving the earlier checksums unchanged.
-        If (DataAddrEnd <= DataAddrStart) Then Return
+        ' A range that ends before it starts returns, leaving the earlier checksums unchanged.
+        If (DataAddrEnd < DataAddrStart) Then Return
 
         ' Cleared first so no stale value stays shown when no CRC option is selected.
         Form1.Form1_vDisplayTabPageCRC32(Form1.TabControlTabIdx, "CRCxx: ----")

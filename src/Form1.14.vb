@@ -417,8 +417,8 @@ Partial Public Class Form1
 
         ' ChDir is attempted only for a folder that exists, so a stale saved folder leaves the
         ' current directory unchanged.
-        If Dir(sFolder, FileAttribute.Directory) <> "" Then
-            If sFolder <> "" Then
+        If sFolder <> "" Then
+            If Dir(sFolder, FileAttribute.Directory) <> "" Then
                 ChDir(sFolder)
             End If
         End If
@@ -579,6 +579,8 @@ Partial Public Class Form1
             End If
 
             'Show hex/S19 file name loaded
+            Form1_vDisplayTabPageFN(0, "File: " & HexFN)
+            Form1_vDisplayTabPageStartAddr(0, "Start Addr: " & nAddrRangeStart.ToString("X6") & "h")
 
             sDisplay = "Total Segments Range: " & nAddrRangeStart.ToString("X6") & "h - " & nAddrRangeEnd.ToString("X6") & "h"
             ' X6 pads to six hex digits, so 0x7F09 shows as "007F09h". Addresses above 0xFFFFFF
@@ -721,6 +723,8 @@ Partial Public Class Form1
             End If
 
             'Show hex/S19 file name loaded
+            Form1_vDisplayTabPageFN(1, "File: " & HexFN)
+            Form1_vDisplayTabPageStartAddr(1, "Start Addr: " & nAddrRangeStart.ToString("X6") & "h")
 
             sDisplay = "Segment Total Range: " & nAddrRangeStart.ToString("X6") & "h - " & nAddrRangeEnd.ToString("X6") & "h"
             ToolTipLoadHexFile.SetToolTip(Me.lblTab1CRCHashTotal, sDisplay)
@@ -857,6 +861,8 @@ Partial Public Class Form1
             End If
 
             'Show hex/S19 file name loaded
+            Form1_vDisplayTabPageFN(2, "File: " & HexFN)
+            Form1_vDisplayTabPageStartAddr(2, "Start Addr: " & nAddrRangeStart.ToString("X6") & "h")
             sDisplay = "Segment Total Range: " & nAddrRangeStart.ToString("X6") & "h - " & nAddrRangeEnd.ToString("X6") & "h"
             ToolTipLoadHexFile.SetToolTip(Me.lblTab2CRCHashTotal, sDisplay)
             DisplayStr(sDisplay & " | " & lblTab2CRCHashTotal.Text)
@@ -996,6 +1002,8 @@ Partial Public Class Form1
             End If
 
             'Show hex/S19 file name loaded
+            Form1_vDisplayTabPageFN(3, "File: " & HexFN)
+            Form1_vDisplayTabPageStartAddr(3, "Start Addr: " & nAddrRangeStart.ToString("X6") & "h")
 
             sDisplay = "Total Segment Range: " & nAddrRangeStart.ToString("X6") & "h - " & nAddrRangeEnd.ToString("X6") & "h"
             ToolTipLoadHexFile.SetToolTip(Me.lblTab3CRCHashTotal, sDisplay)

@@ -79,6 +79,8 @@ Partial Public Class Form1
             ' X6 pads to at least six digits; addresses above FFFFFFh print with more.
             sTemp = "Segment Total Range: " + iChksumStartAddr.ToString("X6") + "h - " + iChksumEndAddr.ToString("X6") + "h"
             Call ToolTipLoadHexFile.SetToolTip(Me.lblTab4CRCHashTotal, sTemp)
+            Call Form1_vDisplayTabPageFN(4, "File: " + sFN)
+            Call Form1_vDisplayTabPageStartAddr(4, "Start Addr: " + iChksumStartAddr.ToString("X6") + "h")
 
             Call DisplayStr(sTemp + " | " + lblTab4CRCHashTotal.Text)
 
@@ -168,6 +170,8 @@ Partial Public Class Form1
 
             sTemp = "Total Segment Range: " + iChksumStartAddr.ToString("X6") + "h - " + iChksumEndAddr.ToString("X6") + "h"
             Call ToolTipLoadHexFile.SetToolTip(Me.lblTab5CRCHashTotal, sTemp)
+            Call Form1_vDisplayTabPageFN(5, "File: " + sFN)
+            Call Form1_vDisplayTabPageStartAddr(5, "Start Addr: " + iChksumStartAddr.ToString("X6") + "h")
             Call DisplayStr(sTemp + " | " + lblTab5CRCHashTotal.Text)
 
             Call Form1_vUpdateComboBoxTab(Me.comboboxTab5, Form1_abTab5Data)
