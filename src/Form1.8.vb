@@ -403,7 +403,7 @@ Partial Public Class Form1
                             End If
                             abTmp = ""
                             seedstr = Trim(Mid(sResp, 10, Len(sResp) - 10))
-                            For iIndex = 0 To iNumOfBytes
+                            For iIndex = 0 To iNumOfBytes - 1
                                 ' Seed bytes are joined without separators, so "AA BB" becomes
                                 ' "AABB".
                                 abTmp = abTmp + Mid(seedstr, (iIndex * 3) + 1, 2)
