@@ -102,7 +102,7 @@ Public Class SecurityTests
             Assert.True(File.Exists(Path.Combine(dir, KeyFolder, "KeyDll.dll")))
             Assert.Equal("Key File: KeyDll.dll", app.Ui(Function() app.Form.lblDLLKeyFile.Text))
             Assert.True(app.Ui(Function() app.Form.chkAutoGenKey.Visible))
-            app.Form.BeginInvoke(New Action(Sub() app.Form.Menu_Exit.PerformClick()))
+            ' Leaving the Using closes the window, which writes the settings file.
         End Using
         Using app As New AppHost(dir)
             Assert.Equal("Key File: KeyDll.dll", app.Ui(Function() app.Form.lblDLLKeyFile.Text))
