@@ -184,8 +184,6 @@ Partial Module Flash
                 Form1.SetProgramUpdateDateOEM(False)  ' update the date if necessary
 
             Case 27  'Read Supplier & OEM Programming Date
-                Flash_sECUReplyStr = ""
-                Flash_bBootLoadOpCmd = 51   ' Jump to common ECU Reply Check
                 Flash_vReadAllOEMProgDate()
 
             Case 28 ' DOWNLOAD CURRENT IN VIEW TAB SEGMENT

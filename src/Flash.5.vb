@@ -189,7 +189,7 @@ Partial Module Flash
 
     ''' <summary>
     ''' Each step-0 call sends one Transfer Data block, and step 1 checks its ack. It returns 2 once
-    ''' the index passes the end address, otherwise 0 or OpErrGeneral.
+    ''' the index passes the end address, 1 while step 1 has no fitting ack, otherwise 0 or OpErrGeneral.
     ''' </summary>
     Private Function Flash_iDownload_DataXfer(ByRef Flash_abBuffer() As Integer) As Integer
         '---------------------------------------------------
@@ -278,6 +278,7 @@ Partial Module Flash
                 Application.DoEvents()
 
             Case Is = 1                                             'Get Program Upload Ack
+                Flash_iDownload_DataXfer = 1
                 If Flash_sECUReplyStr <> "" Then
                     TempStr = Trim(Mid(Flash_sECUReplyStr, 7, Len(Flash_sECUReplyStr) - 7))
                     If Mid(Flash_sECUReplyStr, 1, 6) = "Ack >>" And Mid(TempStr, 1, 5) = "02 76" Then
@@ -496,7 +497,7 @@ Partial Module Flash
         Tday = Right$(Tday, 2)
 
         TempStr = Tyear & Tmonth & Tday
-        d = ""
+        d = TempStr
         If boConfirmDateCode = True Then
             caption = "Please Enter the Date in YYYYMMDD" & vbCrLf & vbCrLf & "请输入日期为 YYYYMMDD"
             sState = "Update Programming Date 更新日期(指纹)"

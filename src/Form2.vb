@@ -458,7 +458,7 @@ Public Class Form2
         Dim idx As Integer = tvBootloader.SelectedNode.Index + 1
         Dim node As TreeNode = tvBootloader.SelectedNode
 
-        If idx >= 0 Then
+        If node.NextNode IsNot Nothing Then
             If node.Parent Is Nothing Then
                 Return
             End If
