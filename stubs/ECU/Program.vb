@@ -1,11 +1,13 @@
 ' Stand-in for the ECU at the other end of the CAN bus, written from what the program sends and how it reads the
 ' replies (UDS_Network_Layer.vb, UDS_Process_Layer.vb Read_Message, Form1.8/10/13, Module_EE_Data.vb, Flash*.vb).
 '
-' Start:  mono ECU.exe [REQUEST_ID [REPLY_ID [MORE_REQUEST_IDS...]]] [--access=SID]
+' Start:  mono ECU.exe [REQUEST_ID [REPLY_ID [MORE_REQUEST_IDS...]]] [--access=SID] [--pending=MS] [--running=N]
 '         IDs in hex; defaults 7E0 (physical requests), 7E8 (replies), 7DF (functional requests, the
 '         %TesterTxIDAlt broadcast ID; used when no more IDs are given). An ID above 7FF is an extended frame.
 '         --access names the SID of the supplier access-code request (%CmdStrSupplierAccessCode, e.g.
 '         BB,01,B3,B2,B1,B0), default BB; it is answered with SID + 40h and the rest of the request, any code.
+'         --pending sets how long (decimal ms, default 300) the erase routine takes after its 7F 31 78.
+'         --running makes 31 03 answer 03 (still running) N times after each routine start before 02 (completed).
 ' It joins the virtual bus of the canlibCLSNET stand-in (channel 0, CANLIB_STUB_PORT) and runs until killed,
 ' printing one line per request and reply.
 '
@@ -31,7 +33,7 @@ Imports canlibCLSNET
 Module Program
 
     Private Const WaitMs As Integer = 1000          ' N_Bs / N_Cr: wait for a flow control or a consecutive frame
-    Private Const PendingMs As Integer = 300        ' how long the erase routine takes after its 7F 31 78
+    Private pendingMs As Integer = 300              ' how long the erase routine takes after its 7F 31 78
     Private Const MaxBlockLength As Integer = &H402  ' reported by 74: 36 + counter + 400h data bytes
     Private Const DtcAvailabilityMask As Byte = &HFF
 
@@ -39,6 +41,7 @@ Module Program
     Private ReadOnly requestIds As New List(Of Integer)
     Private replyId As Integer = &H7E8
     Private accessSid As Integer = &HBB
+    Private runningAnswers As Integer                ' --running: 31 03 answers 03 this many times after a start
 
     Private ReadOnly dids As New Dictionary(Of Integer, Byte())
     Private ReadOnly dtcCodes As New List(Of Integer)
@@ -47,6 +50,8 @@ Module Program
     Private ReadOnly flash As New Dictionary(Of Long, Byte)
     ' Routine id -> what 31 02 answers after the id: result (01 pass / 02 fail) and its detail bytes.
     Private ReadOnly routines As New Dictionary(Of Integer, Byte())
+    ' Routine id -> how many more 31 03 requests get 03 (still running).
+    Private ReadOnly running As New Dictionary(Of Integer, Integer)
 
     Private ReadOnly rnd As New Random()
     Private seedLevel As Integer = -1    ' sub-function of the last seed request, -1 when no seed is pending
@@ -62,12 +67,16 @@ Module Program
             For Each a As String In args
                 If a.StartsWith("--access=") Then
                     accessSid = Convert.ToInt32(a.Substring(9), 16)
+                ElseIf a.StartsWith("--pending=") Then
+                    pendingMs = Integer.Parse(a.Substring(10))
+                ElseIf a.StartsWith("--running=") Then
+                    runningAnswers = Integer.Parse(a.Substring(10))
                 Else
                     ids.Add(Convert.ToInt32(a, 16))
                 End If
             Next
         Catch ex As FormatException
-            Console.WriteLine("usage: ECU.exe [REQUEST_ID [REPLY_ID [MORE_REQUEST_IDS...]]] [--access=SID]  (hex)")
+            Console.WriteLine("usage: ECU.exe [REQUEST_ID [REPLY_ID [MORE_REQUEST_IDS...]]] [--access=SID] [--pending=MS] [--running=N]  (IDs and SID hex)")
             Return 2
         End Try
         requestIds.Add(If(ids.Count > 0, ids(0), &H7E0))
@@ -258,13 +267,14 @@ Module Program
     ''' %CmdStr... with StartAddr, Size, Chksums and TotalChksums):
     '''   nothing           pre-condition or any plain routine: passes;
     '''   1, 2 or 4 bytes   integrity: the CRC-8/16/32 of every programmed byte, by address, equals them;
-    '''   address + size    erase: the range becomes blank; 7F 31 78 first, the reply PendingMs later;
+    '''   address + size    erase: the range becomes blank; 7F 31 78 first, the reply pendingMs later;
     '''   address + size + 1, 2 or 4 bytes   CRC check: the CRC-8/16/32 of the programmed bytes of the range
     '''                     equals them.
     ''' An address and a size are 4 bytes each, or as an addressAndLengthFormatIdentifier (hi nibble: size bytes, lo
     ''' nibble: address bytes) before them says, or 3, 2 or 1 bytes each when that is what fits.
-    ''' Replies: 71 01 id result; 71 03 id 02 (completed); 71 02 id result detail, where detail is the computed CRC
-    ''' for the CRC check and the result again otherwise. Result 01 pass, 02 fail.
+    ''' Replies: 71 01 id result; 71 03 id 02 (completed; 03, still running, the first --running times); 71 02 id
+    ''' result detail, where detail is the computed CRC for the CRC check and the result again otherwise. Result 01
+    ''' pass, 02 fail.
     ''' </summary>
     Private Function Routine(req As Byte()) As Byte()
         If req.Length < 4 Then Return Nak(&H31, &H13)
@@ -299,13 +309,18 @@ Module Program
                     Return Nak(&H31, &H13)
                 End If
                 routines(id) = outcome
+                running(id) = runningAnswers
                 If erasing Then
                     Send(Nak(&H31, &H78))
-                    Thread.Sleep(PendingMs)
+                    Thread.Sleep(pendingMs)
                 End If
                 Return Echo(req, 4, {outcome(0)})
             Case 2, 3
                 If Not routines.TryGetValue(id, outcome) Then Return Nak(&H31, &H24)
+                If (req(1) And &H7F) = 3 AndAlso running(id) > 0 Then
+                    running(id) -= 1
+                    Return Echo(req, 4, {CByte(3)})
+                End If
                 If (req(1) And &H7F) = 3 Then Return Echo(req, 4, {CByte(2)})
                 Return Echo(req, 4, outcome)
             Case Else
