@@ -351,7 +351,7 @@ Partial Public Class Form1
             '=================================
             While InStr(V, "(") <> 0
                 Q = V.LastIndexOf("(") + 1
-                R = V.IndexOf(")")
+                R = V.IndexOf(")", Q)
                 R = R + 1
 
                 OutS = Mid(V, Q, R - Q + 1)
@@ -439,7 +439,7 @@ Partial Public Class Form1
         End If
 
         OutS = ""
-        ' Only uppercase forms are recognised: "0X1F" and "1FH" both become "31". Any token ending
+        ' Only uppercase forms are recognised: "0X1F" and "1FH" both become "031". Any token ending
         ' in H whose other characters are all 0-9 or A-F is converted too, so such a word is read
         ' as a number.
         If Mid(D, 1, 2) = "0X" Then
@@ -468,10 +468,11 @@ Partial Public Class Form1
             Return (OutV)
         End If
 
-        ' Eight hex digits wrap into the signed range, so "FFFFFFFF" gives "-1". More than eight
-        ' digits throws.
+        ' Eight hex digits wrap into the signed range, so "FFFFFFFF" gives "-001". More than eight
+        ' digits throws. At least three digits, so a Tx or verify list reads it as a decimal
+        ' expression, not as a two-character hex byte.
         V = Convert.ToInt32(OutS, 16)
-        OutV = V.ToString
+        OutV = V.ToString("000")
 
         Return (OutV)
     End Function
