@@ -12,12 +12,15 @@ Public Module TestFiles
 %DiagMode=02,Programming
 %DiagMode=03,Extended
 %DiagMode=40,Supplier
+%DTCReadStatusCountMask=FF
+%DTCReadCurrentStatusMask=FF
 %DTCClearInfoByStatusMask=FF,FF,FF
 %Service=ReadDataByIdentifier
 %SID=22
 %option1=F190,VIN (ASCII),Word
 %option1=F40D,Data:Speed(F;1;1;D;km/h):Temp(F;2;1;D-40;degC),Word
 %option1=F199,Date (BCD),Word
+%option1=F40D,State:Mode(V;1;1;{50=on|0=off}):Flags(B;2;1;{1=b1|2=b2}),Word
 %option1=F40E,Missing,Word
 %Parameter=%option1
 %Descriptor=DID high,DID low
@@ -39,6 +42,11 @@ Public Module TestFiles
 %SID=23
 %Parameter=00
 %Descriptor=Format
+%End
+%Service=RoutineControl
+%SID=31
+%Parameter=01,FF,00,00,00,10,00,00,00,00,10
+%Descriptor=Start,Id high,Id low,A3,A2,A1,A0,S3,S2,S1,S0
 %End
 %NAK
 %NAKCode=11,serviceNotSupported
