@@ -66,6 +66,8 @@ Public Class SettingTests
                        app.Form.OptEraseAllSegment.Checked = True
                        dlg.OK_Button.PerformClick()
                    End Sub)
+            ' The dialog's loop ends before File > Exit is clicked.
+            app.Pump(300)
             app.Form.BeginInvoke(New Action(Sub() app.Form.Menu_Exit.PerformClick()))
         End Using
         Dim settings = File.ReadAllText(Path.Combine(dir, SettingsFile))
