@@ -428,6 +428,7 @@ err:    TB_TesterTxIDAlt.Text = "0000"
             Exit Sub
         End If
 
+        If Not IsNumeric("&H" & txtEERdAddr.Text) Then EE_vReadEEByAddr() : Exit Sub ' it shows the message for bad hex
         iAddr = CInt("&H" & txtEERdAddr.Text)
         ' Clamps the window so the read ends at 1FFh at most. For example, address 1F8h with
         ' length 16 gives 208h, so the read starts at 1F0h.
@@ -453,6 +454,7 @@ err:    TB_TesterTxIDAlt.Text = "0000"
             Exit Sub
         End If
 
+        If Not IsNumeric("&H" & txtEERdAddr.Text) Then EE_vReadEEByAddr() : Exit Sub ' it shows the message for bad hex
         iAddr = CInt("&H" & txtEERdAddr.Text)
         ' Steps back one window; if a full step would go below 0, it starts at 0000 instead. For
         ' example, 0010h with length 16 becomes 0000h.
@@ -476,6 +478,7 @@ err:    TB_TesterTxIDAlt.Text = "0000"
             Exit Sub
         End If
 
+        If Not IsNumeric("&H" & txtEERdAddr.Text) Then EE_vReadEEByAddr() : Exit Sub ' it shows the message for bad hex
         iAddr = CInt("&H" & txtEERdAddr.Text)
         ' Steps forward one window. If the next window would pass 1FFh, the last full window,
         ' starting at 200h minus the length, is used instead.

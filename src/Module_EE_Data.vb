@@ -384,6 +384,7 @@ Module Module_EE_Data
         ns = Microsoft.VisualBasic.Right(ns, 4)
 
         Form1.txtEERdAddr.Text = ns
+        Form1.RichTextBox_Result.AppendText(ns & CRLF)
 
         i = CUInt("&H" + ns)
         ' EE space is 000h to 1FFh (512 bytes), so larger addresses are refused.
@@ -536,8 +537,10 @@ notValidInput:
             For i = 0 To TxStrBuf(nTxStrMsgLenPos)
                 Form1.frm1_abDirectCmdBuffer(i) = TxStrBuf(i)
             Next i
-            ' If byte 0 is still 0 after the send, no reply arrived.
+            ' If byte 0 is still 0 after the send, no reply arrived; byte 1 is cleared too, so an
+            ' &HFC left over from the last write is not taken for this one when the send fails.
             Form1.frm1_abRxBufTemp(0) = 0
+            Form1.frm1_abRxBufTemp(1) = 0
             Form1.SendCmdString()
 
             ' &HFC is the positive response to the write request &HBC.
@@ -547,9 +550,9 @@ notValidInput:
                 Form1.RichTextBox_Result.AppendText("Error: Upload EE data Timeout !" & CRLF)
                 Return False
             ElseIf Form1.frm1_abRxBufTemp(1) = &H7F Then
-                ' Only code &H21 at byte 2 is retried, for up to 3 attempts in all. Any other
-                ' negative response fails at once without a message.
-                If Form1.frm1_abRxBufTemp(2) = &H21 Then
+                ' Only code &H21 (busy) at byte 3, after 7F and the echoed SID, is retried, for up to
+                ' 3 attempts in all. Any other negative response fails at once without a message.
+                If Form1.frm1_abRxBufTemp(3) = &H21 Then
                     k = k - 1
                 Else
                     Return False
@@ -617,7 +620,7 @@ notValidInput:
         abTxBuf(0) = 0
         ' Same grouping as the display: each run of up to 8 contiguous words goes out as one write
         ' of at most 16 data bytes, so at most 22 bytes of abTxBuf are used.
-        Do While i < 255
+        Do While i < nRowSize
             NewEEAddr = EE_abEEMapData(i, 0)
             '----------------
             ' If address overlap found
