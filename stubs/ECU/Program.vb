@@ -1,11 +1,12 @@
 ' Stand-in for the ECU at the other end of the CAN bus, written from what the program sends and how it reads the
 ' replies (UDS_Network_Layer.vb, UDS_Process_Layer.vb Read_Message, Form1.8/10/13, Module_EE_Data.vb, Flash*.vb).
 '
-' Start:  mono ECU.exe [REQUEST_ID [REPLY_ID [MORE_REQUEST_IDS...]]] [--access=SID]
+' Start:  mono ECU.exe [REQUEST_ID [REPLY_ID [MORE_REQUEST_IDS...]]] [--access=SID] [--busy-writes=N]
 '         IDs in hex; defaults 7E0 (physical requests), 7E8 (replies), 7DF (functional requests, the
 '         %TesterTxIDAlt broadcast ID; used when no more IDs are given). An ID above 7FF is an extended frame.
 '         --access names the SID of the supplier access-code request (%CmdStrSupplierAccessCode, e.g.
 '         BB,01,B3,B2,B1,B0), default BB; it is answered with SID + 40h and the rest of the request, any code.
+'         --busy-writes=N answers the first N EEPROM writes (BC) with 7F BC 21 (busy) and leaves the store as it is.
 ' It joins the virtual bus of the canlibCLSNET stand-in (channel 0, CANLIB_STUB_PORT) and runs until killed,
 ' printing one line per request and reply.
 '
@@ -39,6 +40,7 @@ Module Program
     Private ReadOnly requestIds As New List(Of Integer)
     Private replyId As Integer = &H7E8
     Private accessSid As Integer = &HBB
+    Private busyWrites As Integer
 
     Private ReadOnly dids As New Dictionary(Of Integer, Byte())
     Private ReadOnly dtcCodes As New List(Of Integer)
@@ -62,12 +64,14 @@ Module Program
             For Each a As String In args
                 If a.StartsWith("--access=") Then
                     accessSid = Convert.ToInt32(a.Substring(9), 16)
+                ElseIf a.StartsWith("--busy-writes=") Then
+                    busyWrites = Integer.Parse(a.Substring(14))
                 Else
                     ids.Add(Convert.ToInt32(a, 16))
                 End If
             Next
         Catch ex As FormatException
-            Console.WriteLine("usage: ECU.exe [REQUEST_ID [REPLY_ID [MORE_REQUEST_IDS...]]] [--access=SID]  (hex)")
+            Console.WriteLine("usage: ECU.exe [REQUEST_ID [REPLY_ID [MORE_REQUEST_IDS...]]] [--access=SID] [--busy-writes=N]  (IDs, SID hex)")
             Return 2
         End Try
         requestIds.Add(If(ids.Count > 0, ids(0), &H7E0))
@@ -355,7 +359,10 @@ Module Program
         Return Echo(req, 2)
     End Function
 
-    ''' <summary>BA sub hi lo count -> FA sub hi lo count data; BC sub hi lo n data -> FC sub hi lo n.</summary>
+    ''' <summary>
+    ''' BA sub hi lo count -> FA sub hi lo count data; BC sub hi lo n data -> FC sub hi lo n (7F BC 21 while
+    ''' busyWrites lasts). Data bytes in the order sent, at addr, addr + 1, ...; out of 000h-1FFh 7F sid 31.
+    ''' </summary>
     Private Function EepromAccess(req As Byte()) As Byte()
         Dim sid As Byte = req(0)
         If req.Length < 5 OrElse req.Length <> If(sid = &HBA, 5, 5 + req(4)) Then Return Nak(sid, &H13)
@@ -363,6 +370,10 @@ Module Program
         Dim n As Integer = req(4)
         If n = 0 OrElse addr + n > eeprom.Length Then Return Nak(sid, &H31)
         If sid = &HBC Then
+            If busyWrites > 0 Then
+                busyWrites -= 1
+                Return Nak(sid, &H21)
+            End If
             Array.Copy(req, 5, eeprom, addr, n)
             Return Echo(req, 5)
         End If
