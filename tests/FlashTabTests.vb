@@ -1,4 +1,3 @@
-Imports WT_UDS_CAN_Diagnostic_Tool
 
 ''' <summary>
 ''' Flash data tabs 0-5: HEX and S19 loading, segments, CRC and sums (issue 6). Expected CRCs and
