@@ -1,4 +1,3 @@
-
 ''' <summary>
 ''' Flash data tabs 0-5: HEX and S19 loading, segments, CRC and sums (issue 6). Expected CRCs and
 ''' sums were worked out apart from the program (zlib.crc32, binascii.crc_hqx, plain sums).
