@@ -361,7 +361,7 @@ Public Class BootloaderTests
     End Sub
 
     <Fact>
-    Public Sub TransferWindowCopiesToTheClipboardAndClears()
+    Public Sub TransferWindowCopiesSelectsAllAndClears()
         Using app As New AppHost(NewWorkDir())
             Dim xfer = BootloaderTests.Xfer(app)
             app.Ui(Sub()
@@ -371,6 +371,17 @@ Public Class BootloaderTests
                        xfer.BTN_Save_MessToClipboard.PerformClick()
                    End Sub)
             Assert.Equal("one" & vbCrLf & "two" & vbCrLf & vbCrLf, app.Ui(Function() Clipboard.GetText()))
+            app.Ui(Sub()
+                       Clipboard.SetText("-")
+                       ' The double-click places the caret first.
+                       xfer.richtxtboxDisplay.SelectionStart = 0
+                       GetType(Control).GetMethod("OnMouseDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(xfer.richtxtboxDisplay, {New MouseEventArgs(MouseButtons.Left, 2, 1, 1, 0)})
+                   End Sub)
+            Assert.StartsWith("one", app.Ui(Function() xfer.richtxtboxDisplay.SelectedText))
+            ' Ctrl+C is typed on the X display, where Control.ModifierKeys reads it.
+            Process.Start("xdotool", "key ctrl+c").WaitForExit()
+            app.Pump(500)
+            Assert.StartsWith("one", app.Ui(Function() Clipboard.GetText()))
             app.Ui(Sub() xfer.BTN_Clear_Mess1.PerformClick())
             Assert.Equal("", app.Ui(Function() xfer.richtxtboxDisplay.Text))
             app.Ui(Sub() xfer.Close())
