@@ -58,6 +58,9 @@ Public Class AppHost
     End Function
 
     Private Sub AnswerDialogs(sender As Object, e As EventArgs)
+        ' Under Mono the message loop of a closed Form1 now and then keeps running; its timer then
+        ' stops, so it can't touch the dialogs of the next start, which run on another thread.
+        If Form.IsDisposed Then CType(sender, System.Windows.Forms.Timer).Stop() : Return
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
             If Not f.Visible Then Continue For
             Select Case f.GetType().Name
@@ -150,7 +153,7 @@ Public Class AppHost
     Public Sub Dispose() Implements IDisposable.Dispose
         ' Closes the top form until the program's thread ends: open dialogs first, then Form1.
         For i = 1 To 100
-            If uiThread.Join(300) Then Exit For
+            If uiThread.Join(300) OrElse Form.IsDisposed Then Exit For
             Try
                 Form.BeginInvoke(New Action(Sub() TopForm()?.Close()))
             Catch ex As InvalidOperationException
