@@ -398,6 +398,7 @@ err:    TB_TesterTxIDAlt.Text = "0000"
     End Sub
 
     Private Sub btnEEAbort_Click(sender As Object, e As EventArgs) Handles btnEEAbort.Click
+        EE_boAbort = True
     End Sub
 
 

@@ -249,7 +249,10 @@ Module Functions
     End Function
 
     Public Function GetQueueLevel() As Long
-        Return Nothing
+        ' Frames waiting in the receive queue of hnd0, the one handle open while online.
+        Dim level As Object = 0
+        status = Canlib.canIoCtl(hnd0, Canlib.canIOCTL_GET_RX_BUFFER_LEVEL, level)
+        Return level
     End Function
 
     Public Function GetErrorString(ByVal status As Byte) As String

@@ -24,6 +24,8 @@ Module Module_EE_Data
 
 
     Dim EE_iDataSize As Integer
+    ' Set by the EE panel's Abort button; the running download or upload stops after its request in progress.
+    Public EE_boAbort As Boolean
 
     Dim CRLF As String = Chr(13) + Chr(10)
     ''' <summary>
@@ -435,6 +437,7 @@ notValidInput:
         sRxData = ""
 
         If Form1.frm1_boOnLineCheck() = False Then Exit Sub
+        EE_boAbort = False
 
         '-----------------------------------------------------------------------
         ' clear EE memory buffer
@@ -481,6 +484,12 @@ notValidInput:
                 Form1.RichTextBox_Result.AppendText("Error: Read EE data. Check CAN or device connection" & CRLF)
                 ' Any failed fragment aborts the read. Bytes already copied stay in the buffer and
                 ' nothing is displayed.
+                Exit Sub
+            End If
+            ' DoEvents lets a click on Abort be handled between requests.
+            Application.DoEvents()
+            If EE_boAbort Then
+                Form1.RichTextBox_Result.AppendText("EE upload aborted" & CRLF)
                 Exit Sub
             End If
         Next iMapStartIdx
@@ -602,6 +611,7 @@ notValidInput:
             Exit Sub
         End If
         Form1.RichTextBox_Result.Clear()
+        EE_boAbort = False
         '----------------------------------------------------------
 
         '-----------------------------------------------------------------------------------------
@@ -676,6 +686,10 @@ notValidInput:
             Do While GetTickCount() < RealTimeCHK
                 Application.DoEvents()
             Loop
+            If EE_boAbort Then
+                Form1.RichTextBox_Result.AppendText("EE download aborted" & CRLF)
+                Exit Sub
+            End If
 
             EEDataStr = "0000" & Hex(EE_abEEMapData(i, CurrentIdx))
             EEDataStr = Microsoft.VisualBasic.Right(EEDataStr, 4) + " "

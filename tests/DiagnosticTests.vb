@@ -72,7 +72,37 @@ Public Class DiagnosticTests
             For Each reply In {"50 01", "50 02", "50 03", "50 40"}
                 Assert.Contains("TX 7E8: " & reply, ecu.Output)
             Next
-            Assert.Contains("7F 20 11 (serviceNotSupported)", app.Log())
+            Assert.Contains("Stop Diag Session Req >>   01,20" & vbCrLf & "Ack >>   01 60", app.Log())
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Queue Level and Read Rx Frame work on the online channel's receive queue, where the ECU's
+    ''' replies arrive; the test's own node of the bus sends frames that nobody reads.
+    ''' </summary>
+    <Fact>
+    Public Sub QueueLevelCountsWaitingFramesAndReadRxFrameTakesOneOfTheRxId()
+        Using app As New AppHost(NewWorkDir(), {WriteFile("demo.ini", DemoIni)})
+            app.GoOnline()
+            Dim node = canlibCLSNET.Canlib.canOpenChannel(1, 0)
+            canlibCLSNET.Canlib.canBusOn(node)
+            Dim f = app.Form
+            app.Ui(Sub()
+                       f.Button1.PerformClick()
+                       f.Button2.PerformClick()
+                   End Sub)
+            ' A frame of another ID is taken from the queue too, and not printed.
+            For Each id In {&H7E9, &H7E8, &H7E8, &H7E8}
+                canlibCLSNET.Canlib.canWrite(node, id, {CByte(id And &HFF), 1, 2, 3, 4, 5, 6, 7}, 8, canlibCLSNET.Canlib.canMSG_STD)
+            Next
+            app.Pump(500)
+            app.Ui(Sub()
+                       For Each b In {f.Button1, f.Button2, f.Button1, f.Button2, f.Button1}
+                           b.PerformClick()
+                       Next
+                   End Sub)
+            canlibCLSNET.Canlib.canClose(node)
+            Assert.Equal(String.Join(vbCrLf, {"0", "4", "3", "232,1,2,3,4,5,6,7", "2", ""}), app.Log())
         End Using
     End Sub
 

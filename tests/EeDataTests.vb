@@ -125,6 +125,42 @@ Public Class EeDataTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Abort, clicked while an upload or a download runs, stops it after the request in progress;
+    ''' the next upload runs whole.
+    ''' </summary>
+    <Fact>
+    Public Sub AbortStopsUploadAndDownloadAfterTheRequestInProgress()
+        Dim lines = {"Addr,Long,"}.Concat(Enumerable.Range(0, 64).Select(Function(r) (2 * r).ToString("X4") & ",ABCD,")).ToArray()
+        Using ecu As New EcuProcess(), app = Start(ecu, lines)
+            Dim f = app.Form
+            ' Both clicks are queued: Abort is handled by the upload's DoEvents after its first request.
+            f.BeginInvoke(New Action(AddressOf f.btnEEUpLoadFromServer.PerformClick))
+            f.BeginInvoke(New Action(AddressOf f.btnEEAbort.PerformClick))
+            WaitFor(app, "EE upload aborted")
+            Assert.Single(Requests(ecu, "BA"))
+            ' The download waits 40 ms a word, eight words a write: a second in, it is mid-map.
+            f.BeginInvoke(New Action(AddressOf f.btnEEDownloadToServer.PerformClick))
+            Thread.Sleep(1000)
+            app.Ui(Sub() f.btnEEAbort.PerformClick())
+            WaitFor(app, "EE download aborted")
+            Assert.DoesNotContain("EE Addr: 0070h", app.Log())
+            app.Pump(300)
+            Assert.InRange(Requests(ecu, "BC").Length, 1, 7)
+            Click(app, f.btnEEUpLoadFromServer)
+            Assert.Contains("0000  ABCD ABCD", app.Log())
+            Assert.Equal(33, Requests(ecu, "BA").Length)
+        End Using
+    End Sub
+
+    Private Shared Sub WaitFor(ByVal app As AppHost, ByVal text As String)
+        Dim sw = Stopwatch.StartNew()
+        Do Until app.Log().Contains(text)
+            Assert.True(sw.ElapsedMilliseconds < 20000, "not seen: " & text)
+            Thread.Sleep(50)
+        Loop
+    End Sub
+
     <Fact>
     Public Sub ExitHidesThePanel()
         Using app = Start(Nothing, Map)

@@ -154,6 +154,12 @@ Module Program
                     seedLevel = -1
                 End If
                 Return Suppressible(req)
+            Case &H20
+                ' Stop diagnostic session: back in the default session, no seed pending and no download running.
+                If req.Length <> 1 Then Return Nak(sid, &H13)
+                downloading = False
+                seedLevel = -1
+                Return Echo(req, 1)
             Case &H28
                 If req.Length < 3 Then Return Nak(sid, &H13)
                 Return Suppressible(req)

@@ -79,6 +79,8 @@ Namespace canlibCLSNET
 
         Public Const canNOTIFY_RX As Integer = 1
 
+        Public Const canIOCTL_GET_RX_BUFFER_LEVEL As Integer = 8
+
         Private Const PortEnvName As String = "CANLIB_STUB_PORT"
         Private Const DefaultBasePort As Integer = 47300
         Private Const PortCount As Integer = 16
@@ -459,6 +461,17 @@ Namespace canlibCLSNET
             If node Is Nothing Then Return canStatus.canERR_INVHANDLE
             SyncLock node.Queue
                 node.Queue.Clear()
+            End SyncLock
+            Return canStatus.canOK
+        End Function
+
+        ''' <summary>Only canIOCTL_GET_RX_BUFFER_LEVEL: buffer gets the number of frames in the handle's receive queue.</summary>
+        Public Shared Function canIoCtl(handle As Integer, func As Integer, ByRef buffer As Object) As canStatus
+            Dim node As BusNode = FindNode(handle)
+            If node Is Nothing Then Return canStatus.canERR_INVHANDLE
+            If func <> canIOCTL_GET_RX_BUFFER_LEVEL Then Return canStatus.canERR_PARAM
+            SyncLock node.Queue
+                buffer = node.Queue.Count
             End SyncLock
             Return canStatus.canOK
         End Function
