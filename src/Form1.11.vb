@@ -183,6 +183,8 @@ Partial Public Class Form1
         boShowCommandStrAll = False
         boShowCommandStrTx = False
         boShowCommandStrRx = False
+        ' A log file opened by an earlier run is not written until this run opens one.
+        boScriptFileSaveReady = False
         strTextLine = "=================================================================" + vbNewLine
         strTextLine &= " ===  Start of Scripting Commands in File 开始执行脚本编写    ===" + vbNewLine
         strTextLine &= "================================================================="
@@ -402,6 +404,7 @@ Partial Public Class Form1
                                     'Connot translate No standard format byte "uN" or "uN-v" is found
                                     strTextLine &= vbCrLf & "...Abort Scripting Operation! 运作停止!"
                                     DisplayStr(strTextLine & vbCrLf)
+                                    boScriptActive = False
                                     Exit Do
                                 End If
                             End If
@@ -1053,6 +1056,12 @@ Partial Public Class Form1
                                     If intPosition = 0 Then
                                         strTextLine = "  ?? " + strCmdTemp + "-> Unknown Condition definition 未知的条件定义"
                                         DisplayStr(strTextLine & vbCrLf)
+                                        boScriptActive = False
+                                        Exit Do
+                                    End If
+                                    If Not boScriptFileSaveReady Then
+                                        strTextLine = "...Err: No Output file open, cannot print 没有打开输出文件，无法打印"
+                                        DisplayStr(strTextLine)
                                         boScriptActive = False
                                         Exit Do
                                     End If
