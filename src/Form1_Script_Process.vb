@@ -93,7 +93,7 @@ Partial Public Class Form1
                 End If
 
                 'Check Boundary
-                ii = iStartByte + iLength - 1
+                ii = bStrtPos + iStartByte + iLength - 1
                 If ii > UBound(receive_msg) Then
                     boOK = False
                 End If
@@ -207,7 +207,7 @@ Partial Public Class Form1
                 End If
 
                 'Check Boundary
-                ii = iStartByte + iLength - 1
+                ii = bStrtPos + iStartByte + iLength - 1
                 If ii > UBound(receive_msg) Then
                     boOK = False
                 End If
@@ -285,7 +285,7 @@ Partial Public Class Form1
                 End If
 
                 'Check Boundary
-                ii = iStartByte + iLength - 1
+                ii = bStrtPos + iStartByte + iLength - 1
                 If ii > UBound(receive_msg) Then
                     boOK = False
                 End If
@@ -334,7 +334,7 @@ Partial Public Class Form1
 
                 'Delete last ";"
                 iPos = Len(sF1)
-                If Mid(sF1, iPos, 1) = ";" Then
+                If iPos > 0 AndAlso Mid(sF1, iPos, 1) = ";" Then
                     sF1 = Mid(sF1, 1, iPos - 1)
                 End If
                 sF1 = AddScriptOutput(sName, sF1, "", boInclName)
