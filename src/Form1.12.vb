@@ -43,9 +43,8 @@ Partial Public Class Form1
         S = S.Replace("^", " ^ ")
         S = S.Replace("?", " ? ")
         S = S.Replace(":", " : ")
-        S = S.Replace("IF", " IF ")
-        S = S.Replace("THEN", " THEN ")
-        S = S.Replace("ELSE", " ELSE ")
+        ' IF, THEN and ELSE are spaced only as whole words, so a name such as v_LIFT stays whole.
+        S = System.Text.RegularExpressions.Regex.Replace(S, "\b(IF|THEN|ELSE)\b", " $1 ")
         S = S.Replace("&", " & ")
         S = S.Replace("|", " | ")
         S = S.Replace(">", " > ")
@@ -86,15 +85,15 @@ Partial Public Class Form1
         For I = 0 To LastVar
             W = ObjArray(I)
             If W = KeyNote Then
-                ' Rewrites "X PlusEq 5" as "X = X + 5". The keyword must not be the first token,
-                ' since the token before it is taken as the target.
-                V = V & "= " & ObjArray(I - 1) & " " & MathOp & " "
+                ' Rewrites "X MinusEq 5 + 1" as "X = X - ( 5 + 1 )". The keyword must not be the
+                ' first token, since the token before it is taken as the target.
+                V = V & "= " & ObjArray(I - 1) & " " & MathOp & " ( "
             Else
                 V = V & W & " "
             End If
         Next
 
-        Return Trim(V)
+        Return Trim(V) & " )"
     End Function
 
     Private Function CheckLoopCondition(ByVal D As String) As Boolean
@@ -126,7 +125,7 @@ Partial Public Class Form1
         If Not UpdateFormulaStr(D) Then Return 0 'convert any variable name -> value
         UpdateOprandValue(D) 'expand variable pseudo name -> @Vnn
         PauseTime2 = MathCheckIfThenElse(D) 'returning a pause time in millisec
-
+        If PauseTime2 = "" Then Return 0 'a false IF without ELSE, or a syntax warning: no pause
         PauseTime1 = Convert.ToInt32(PauseTime2)
         ' Clearing the sign bit turns a negative result into a large positive one, which the cap
         ' below then limits. For example, -1 becomes 2147483647, then 600000 ms.
@@ -144,17 +143,19 @@ Partial Public Class Form1
         Dim RData As String
         Dim I As Integer
 
+        ' Resp is the expected data from the script and Ref the ECU reply. A reply shorter than
+        ' the expected data fails, reply bytes beyond it are ignored, and empty expected data
+        ' always passes.
         RLen = Len(Resp)
-        ' A reference shorter than the reply fails. Reference bytes beyond the reply length are
-        ' ignored, and an empty reply always passes.
         If Len(Ref) < RLen Then Return False
 
         Ref = Mid(Ref, 1, RLen)
         ' Both strings hold two hex digits plus one separator per byte, hence the stride of 3.
         For I = 1 To RLen Step 3
-            UDSRef = Mid(Ref, I, 2)
-            If UDSRef <> "$" Then 'not a don't care code
-                RData = Mid(Resp, I, 2)
+            UDSRef = Mid(Resp, I, 2)
+            ' An expected byte written "$" (padded to "0$") or "$$" is a don't care code.
+            If InStr(UDSRef, "$") = 0 Then 'not a don't care code
+                RData = Mid(Ref, I, 2)
                 If RData <> UDSRef Then Return False 'the 2 hex match?
             End If
         Next

@@ -15,13 +15,13 @@ Partial Public Class Form1
         Dim operandValue As Long
 
 
-        ' Operator positions are taken from the formula as passed in, before the placeholders are
-        ' replaced with values. Only one shift or modulo is handled, checked in the order >>, <<,
-        ' %. For example, "8 >> 2" gives 2 and "17 % 5" gives 2.
+        ' Operator positions are taken after the placeholders are replaced with values, so they
+        ' index the formula that is cut. Only one shift or modulo is handled, checked in the
+        ' order >>, <<, %. For example, "8 >> 2" gives 2 and "17 % 5" gives 2.
+        UpdateOprandValue(formula)              'Substitute the Operand with variable name
         rightBitShiftPos = InStr(1, formula, ">>")
         leftBitShiftPos = InStr(1, formula, "<<")
         modulationPos = InStr(1, formula, "%")
-        UpdateOprandValue(formula)              'Substitute the Operand with variable name
         If rightBitShiftPos Then
             Left = Trim(Mid(formula, 1, rightBitShiftPos - 1))
             Right = Trim(Mid(formula, rightBitShiftPos + 2))
@@ -317,9 +317,9 @@ Partial Public Class Form1
                         ' space, e.g. slot 10 becomes "@V0A ".
                         NewSn = "@V" + Trim(j.ToString("X2")) + Space(1)
                         If OldSn = strTemp Then
-                            ' Replace changes every occurrence of the name in the working copy,
-                            ' not only this token.
-                            Q = Q.Replace(OldSn, NewSn)
+                            ' Only this token is replaced, so a longer name that begins with
+                            ' this one is left for its own turn.
+                            strArray(i) = NewSn
                             ExitLoop = True
                             Exit For   'found, then break the for loop
                         End If
@@ -339,7 +339,7 @@ Partial Public Class Form1
                         If OldSn = "" Then Exit For   'exit the for loop
                         NewSn = "@C" + Trim(j.ToString("X2")) + Space(1)
                         If OldSn = strTemp Then
-                            Q = Q.Replace(OldSn, NewSn)
+                            strArray(i) = NewSn
                             ExitLoop = True
                             Exit For   'found, then break the for loop
                         End If
@@ -357,7 +357,7 @@ Partial Public Class Form1
                         If OldSn = "" Then Exit For   'exit the for loop
                         NewSn = "@A" + Trim(j.ToString("X2")) + Space(1)
                         If OldSn = strTemp Then
-                            Q = Q.Replace(OldSn, NewSn)
+                            strArray(i) = NewSn
                             ExitLoop = True
                             Exit For   'found, then break the for loop
                         End If
@@ -371,6 +371,7 @@ Partial Public Class Form1
             End If
         Next
 
+        Q = Join(strArray, " ")       'the tokens with their names replaced
         D = Trim(Q)                   'copy the working copy back to the orginal string
         ' Also True when the formula holds no V_, C_ or A_ name.
         Return ExitLoop
@@ -426,13 +427,12 @@ Partial Public Class Form1
 
     ''' <summary>
     ''' Looks up a name in ScriptDataName by exact match and returns its slot, or -1 when absent.
-    ''' Slot 0 is not searched, so a name held only there also gives -1.
     ''' </summary>
     Private Function searchScriptNameIdx(ByVal N As String) As Integer
         Dim i As Integer
         Dim UBofScriptData As Integer
         UBofScriptData = UBound(ScriptDataName)
-        For i = 1 To UBofScriptData
+        For i = 0 To UBofScriptData
             If ScriptDataName(i) = N Then
                 searchScriptNameIdx = i
                 Return searchScriptNameIdx

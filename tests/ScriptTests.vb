@@ -141,6 +141,49 @@ Math: v_b = v_c + 1
     End Sub
 
     <Fact>
+    Public Sub CompoundAssignmentsModuloAndNamesKeepTheirMeaning()
+        Using app As New AppHost(NewWorkDir(), {WriteFile("demo.ini", DemoIni)})
+            app.GoOnline()
+            ' v_d is a prefix of v_dd, and v_LIFT holds the letters of IF.
+            Dim log = RunScript(app, "Math: Variable = v_d, v_dd, v_x, v_LIFT
+Math: v_d = 3
+Math: v_dd = 7
+Math: v_x = v_d + v_dd
+Math: v_x -= v_dd - 5
+Math: v_x = v_dd % 4 = 3 ? 1 : 0
+Math: v_LIFT = 2
+Math: v_x = v_LIFT * 3
+Pause: IF v_x > 9 THEN 100
+")
+            Dim results = Lines(log).Where(Function(l) l.StartsWith("...v_")).ToArray()
+            Assert.Equal({"...v_d = 3 (3h)", "...v_dd = 7 (7h)", "...v_x = 10 (Ah)", "...v_x = 8 (8h)", "...v_x = 1 (1h)",
+                          "...v_LIFT = 2 (2h)", "...v_x = 6 (6h)"}, results)
+            Assert.Contains("...PAUSE: 0ms", log)   ' a false IF without ELSE waits for nothing
+            Assert.Contains("End of Scripting Commands in File", log)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FilePrintWritesOnlyToALogFileOpenedInTheSameRun()
+        Dim logFile = Path.Combine(Path.GetDirectoryName(WriteFile("x", "")), "print.log")
+        Using app As New AppHost(NewWorkDir(), {WriteFile("demo.ini", DemoIni)})
+            app.GoOnline()
+            app.FileAnswers.Enqueue(WriteFile("open.scp", Header & "File: OpenLogFile
+File: Print = first run
+"))
+            app.FileAnswers.Enqueue(logFile)
+            app.Ui(Sub() app.Form.MenuIEF_SendCmdInFile.PerformClick())
+            Dim log = RunScript(app, "File: Print = second run
+")
+            Assert.Contains("...Err: No Output file open", log)
+            Assert.Contains("Scripting operation aborted!", log)
+            Dim saved = IO.File.ReadAllText(logFile)
+            Assert.Contains("first run", saved)
+            Assert.DoesNotContain("second run", saved)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub VerifyCountsMatchesAndMismatchesAndStopsWhenAsked()
         Using ecu As New EcuProcess(), app As New AppHost(NewWorkDir(), {WriteFile("demo.ini", DemoIni)})
             app.GoOnline()
@@ -166,6 +209,21 @@ Tx ReadDID: 22, F1, 90
 ")
             Assert.Contains(".... Negative Response received! Abort/Stop operation !", log)
             Assert.DoesNotContain("22 F1 90", ecu.Output)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub VerifySkipsDontCareBytes()
+        Using ecu As New EcuProcess(), app As New AppHost(NewWorkDir(), {WriteFile("demo.ini", DemoIni)})
+            app.GoOnline()
+            ' The stand-in answers 22 F4 0D with 62 F4 0D 32 5A; "$" or "$$" marks a byte not compared.
+            Dim log = RunScript(app, "Tx ReadDID: 22, F4, 0D
+RxVerifyReplyData: 62, F4, 0D, $, 5A
+RxVerifyReplyData: 62, $$, 0D, 32, $
+RxVerifyReplyData: 62, F4, 0D, $, 5B
+RxReportVerifyReplyData: Count
+")
+            Assert.Contains("***Total Data Verify 总数据验证: 3; Match 匹配: 2; Not Match 不匹配: 1", log)
         End Using
     End Sub
 
