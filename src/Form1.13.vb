@@ -334,7 +334,7 @@ Partial Public Class Form1
                 ElseIf Mid(strTemp, 1, 2) = "C_" Then
 
                     ExitLoop = False
-                    For j = 0 To UBofScriptData        'find the operand in the variable array
+                    For j = 0 To UBound(ScriptConstantName)        'find the operand in the constant array
                         OldSn = Trim(ScriptConstantName(j))
                         If OldSn = "" Then Exit For   'exit the for loop
                         NewSn = "@C" + Trim(j.ToString("X2")) + Space(1)
@@ -352,7 +352,7 @@ Partial Public Class Form1
 
                 ElseIf Mid(strTemp, 1, 2) = "A_" Then
                     ExitLoop = False
-                    For j = 0 To UBofScriptData        'find the operand in the variable array
+                    For j = 0 To UBound(ScriptECUAddrName)        'find the operand in the address array
                         OldSn = Trim(ScriptECUAddrName(j))
                         If OldSn = "" Then Exit For   'exit the for loop
                         NewSn = "@A" + Trim(j.ToString("X2")) + Space(1)

@@ -164,6 +164,20 @@ Pause: IF v_x > 9 THEN 100
     End Sub
 
     <Fact>
+    Public Sub SeventeenthConstantAndAddressResolveInFormulas()
+        Using app As New AppHost(NewWorkDir(), {WriteFile("demo.ini", DemoIni)})
+            app.GoOnline()
+            ' The constant and address tables hold 32 names each, the variable table 16.
+            Dim names = String.Concat(Enumerable.Range(0, 17).Select(
+                Function(k) "Math: Constant = c_k" & k & " EQU " & k & vbCrLf & "Math: ECUAddress = a_k" & k & " EQU " & k & vbCrLf))
+            Dim log = RunScript(app, names & "Math: Variable = v_a
+Math: v_a = c_k16 + a_k16
+")
+            Assert.Contains("...v_a = 32 (20h)", log)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub FilePrintWritesOnlyToALogFileOpenedInTheSameRun()
         Dim logFile = Path.Combine(Path.GetDirectoryName(WriteFile("x", "")), "print.log")
         Using app As New AppHost(NewWorkDir(), {WriteFile("demo.ini", DemoIni)})
