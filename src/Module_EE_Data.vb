@@ -96,7 +96,8 @@ Module Module_EE_Data
         ' written with the new map.
         LoadEEDataBuffer(FN)
 
-        Form1.btnEEDownloadToServer.Enabled = True
+        ' A file that failed to load, or holds no data row, leaves the download off.
+        Form1.btnEEDownloadToServer.Enabled = EE_iDataSize >= 0
     End Sub
 
     Private Sub ClearEEDataBuffer()
@@ -146,6 +147,7 @@ Module Module_EE_Data
             EE_iDataSize = i - 1
         Catch
             MsgBox("Error opening EE data file")
+            EE_iDataSize = -1
         Finally
             ' Closes file 1 whether loading succeeded or not. A failed load leaves the rows parsed
             ' so far in the buffer.
@@ -168,10 +170,10 @@ Module Module_EE_Data
         j = 0
         For k = 0 To L.Length - 1
             If L.Substring(k, 1) = "," Then
-                ' Each field keeps only its last four hex digits: "1A" becomes "0001A", then
-                ' "001A". Only fields followed by a comma are stored, so a last field with no
-                ' trailing comma is dropped.
-                sTemp = "000" + Trim(L.Substring(i, k - i))
+                ' Each field keeps only its last four hex digits: "1A" becomes "00001A", then
+                ' "001A", and an empty field "0000". Only fields followed by a comma are stored, so
+                ' a last field with no trailing comma is dropped.
+                sTemp = "0000" + Trim(L.Substring(i, k - i))
                 ' The added leading 1 makes a five-digit hex literal, and And 65535 masks that
                 ' digit off again, e.g. "&H1001A" gives 26.
                 sTemp = "&H1" + sTemp.Substring(sTemp.Length - 4, 4)
@@ -566,6 +568,9 @@ notValidInput:
                 Else
                     Return False
                 End If
+            Else
+                ' Any other reply counts as an attempt too.
+                k = k - 1
             End If
         Loop
         Form1.RichTextBox_Result.AppendText("Error: 3 attempts with Negative respond received !" & CRLF)
@@ -698,7 +703,8 @@ notValidInput:
             ' Low byte first, matching the little-endian layout that the full read decodes.
             abTxBuf(TxBufIdx) = EE_abEEMapData(i, CurrentIdx) And &HFF
             TxBufIdx = TxBufIdx + 1
-            abTxBuf(TxBufIdx) = EE_abEEMapData(i, CurrentIdx) >> 8
+            ' An empty cell (-1) goes out as FF FF, the FFFF it displays as.
+            abTxBuf(TxBufIdx) = (EE_abEEMapData(i, CurrentIdx) >> 8) And &HFF
             TxBufIdx = TxBufIdx + 1
 
 
@@ -765,6 +771,7 @@ notValidInput:
 
         If CurrentIdx = 0 Then
             Form1.RichTextBox_Result.Text = "No EE option map selected"
+            Exit Sub
         Else
 
             Form1.RichTextBox_Result.Clear()

@@ -204,6 +204,16 @@ Public Class EeDataTests
         End Using
     End Sub
 
+    ''' <summary>A reply to another request (7E 00) counts as an attempt too: three in all, then the download stops.</summary>
+    <Fact>
+    Public Sub StrayRepliesToAWriteStopAfterThreeAttempts()
+        Using ecu As New EcuProcess("--stray-writes=4"), app = Start(ecu, Map)
+            Click(app, app.Form.btnEEDownloadToServer)
+            Assert.EndsWith("Error: 3 attempts with Negative respond received !" & vbCrLf, app.Log())
+            Assert.Equal(3, Requests(ecu, "BC").Length)
+        End Using
+    End Sub
+
     ''' <summary>Offline, then online with the ECU stand-in stopped after a first good download.</summary>
     <Fact>
     Public Sub WithoutTheEcuUploadAndDownloadReportErrors()
@@ -252,6 +262,18 @@ Public Class EeDataTests
             app.FileAnswers.Enqueue(Nothing)
             app.Ui(Sub() f.menuLoadEEDataFile.PerformClick())
             Assert.Equal({"n/a", "False", "False"}, app.Ui(Function() {f.optEEMap1.Text, f.optEEMap1.Enabled.ToString(), f.btnEEDownloadToServer.Enabled.ToString()}))
+        End Using
+    End Sub
+
+    ''' <summary>An empty field loads as 0000; a missing one leaves the cell empty, shown and written as FFFF.</summary>
+    <Fact>
+    Public Sub EmptyFieldsLoadAsZeroAndEmptyCellsAreWrittenAsFFFF()
+        Using ecu As New EcuProcess(), app = Start(ecu, {"Addr,A,B,", "0010,,1,", "0012,2,"})
+            Click(app, app.Form.btnEEdebugShow)
+            Assert.Equal("0010  0000 0002 " & vbCrLf & vbCrLf, app.Log())
+            app.Ui(Sub() app.Form.optEEMap2.PerformClick())
+            Click(app, app.Form.btnEEDownloadToServer)
+            Assert.Equal({"BC 5A 00 10 04 01 00 FF FF"}, Requests(ecu, "BC"))
         End Using
     End Sub
 End Class

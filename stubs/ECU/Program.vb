@@ -2,12 +2,14 @@
 ' replies (UDS_Network_Layer.vb, UDS_Process_Layer.vb Read_Message, Form1.8/10/13, Module_EE_Data.vb, Flash*.vb).
 '
 ' Start:  mono ECU.exe [REQUEST_ID [REPLY_ID [MORE_REQUEST_IDS...]]] [--access=SID] [--busy-writes=N] [--pending=MS]
-'         [--running=N]
+'         [--running=N] [--stray-writes=N]
 '         IDs in hex; defaults 7E0 (physical requests), 7E8 (replies), 7DF (functional requests, the
 '         %TesterTxIDAlt broadcast ID; used when no more IDs are given). An ID above 7FF is an extended frame.
 '         --access names the SID of the supplier access-code request (%CmdStrSupplierAccessCode, e.g.
 '         BB,01,B3,B2,B1,B0), default BB; it is answered with SID + 40h and the rest of the request, any code.
 '         --busy-writes=N answers the first N EEPROM writes (BC) with 7F BC 21 (busy) and leaves the store as it is.
+'         --stray-writes=N answers the first N EEPROM writes with 7E 00, a reply to another request, and leaves the
+'         store as it is.
 '         --pending sets how long (decimal ms, default 300) the erase routine takes after its 7F 31 78.
 '         --running makes 31 03 answer 03 (still running) N times after each routine start before 02 (completed).
 ' It joins the virtual bus of the canlibCLSNET stand-in (channel 0, CANLIB_STUB_PORT) and runs until killed,
@@ -44,6 +46,7 @@ Module Program
     Private replyId As Integer = &H7E8
     Private accessSid As Integer = &HBB
     Private busyWrites As Integer
+    Private strayWrites As Integer
     Private runningAnswers As Integer                ' --running: 31 03 answers 03 this many times after a start
 
     Private ReadOnly dids As New Dictionary(Of Integer, Byte())
@@ -72,6 +75,8 @@ Module Program
                     accessSid = Convert.ToInt32(a.Substring(9), 16)
                 ElseIf a.StartsWith("--busy-writes=") Then
                     busyWrites = Integer.Parse(a.Substring(14))
+                ElseIf a.StartsWith("--stray-writes=") Then
+                    strayWrites = Integer.Parse(a.Substring(15))
                 ElseIf a.StartsWith("--pending=") Then
                     pendingMs = Integer.Parse(a.Substring(10))
                 ElseIf a.StartsWith("--running=") Then
@@ -81,7 +86,7 @@ Module Program
                 End If
             Next
         Catch ex As FormatException
-            Console.WriteLine("usage: ECU.exe [REQUEST_ID [REPLY_ID [MORE_REQUEST_IDS...]]] [--access=SID] [--busy-writes=N] [--pending=MS] [--running=N]  (IDs, SID hex)")
+            Console.WriteLine("usage: ECU.exe [REQUEST_ID [REPLY_ID [MORE_REQUEST_IDS...]]] [--access=SID] [--busy-writes=N] [--pending=MS] [--running=N] [--stray-writes=N]  (IDs, SID hex)")
             Return 2
         End Try
         requestIds.Add(If(ids.Count > 0, ids(0), &H7E0))
@@ -383,7 +388,7 @@ Module Program
 
     ''' <summary>
     ''' BA sub hi lo count -> FA sub hi lo count data; BC sub hi lo n data -> FC sub hi lo n (7F BC 21 while
-    ''' busyWrites lasts). Data bytes in the order sent, at addr, addr + 1, ...; out of 000h-1FFh 7F sid 31.
+    ''' busyWrites lasts, then 7E 00 while strayWrites lasts). Data bytes in the order sent, at addr, addr + 1, ...; out of 000h-1FFh 7F sid 31.
     ''' </summary>
     Private Function EepromAccess(req As Byte()) As Byte()
         Dim sid As Byte = req(0)
@@ -395,6 +400,10 @@ Module Program
             If busyWrites > 0 Then
                 busyWrites -= 1
                 Return Nak(sid, &H21)
+            End If
+            If strayWrites > 0 Then
+                strayWrites -= 1
+                Return New Byte() {&H7E, 0}
             End If
             Array.Copy(req, 5, eeprom, addr, n)
             Return Echo(req, 5)
