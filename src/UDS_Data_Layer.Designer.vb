@@ -64,7 +64,7 @@ Partial Public Class UDS_Data_Layer
                         CurLine = CurLine.Replace("//", "@")
                         CurLine = CurLine.Split("@")(0)
 
-                        If CurLine.Split("=")(1).ToLower.Equals("on") Then
+                        If CurLine.Split("=")(1).Trim.ToLower.Equals("on") Then
                             SecurityFunction = True
                         Else
                             SecurityFunction = False
@@ -148,7 +148,7 @@ Partial Public Class UDS_Data_Layer
                         uData.DSD_Name = service
                         CurLine = File.ReadLine
                         CurLine = CurLine.Replace("//", "@")
-                        CurLine = CurLine.Split("@")(0)
+                        CurLine = CurLine.Split("@")(0).Trim
                         Do While CurLine IsNot Nothing
                             Select Case CurLine.Split("=")(0)
                                 Case "%SID"
@@ -224,7 +224,7 @@ Partial Public Class UDS_Data_Layer
                             Try
                                 'note:  Exception 8002 can be not taken for comment line that expected commented out by @//! @//! @//! @//!
                                 CurLine = CurLine.Replace("//", "@")
-                                CurLine = CurLine.Split("@")(0)
+                                CurLine = CurLine.Split("@")(0).Trim
                             Catch ex As Exception
                                 Application.DoEvents()
                             End Try
@@ -239,7 +239,7 @@ Partial Public Class UDS_Data_Layer
                         CurLine = File.ReadLine
                         bLineIdx = bLineIdx + 1
                         CurLine = CurLine.Replace("//", "@")
-                        CurLine = CurLine.Split("@")(0)
+                        CurLine = CurLine.Split("@")(0).Trim
                         Do While CurLine IsNot Nothing
                             Select Case CurLine.Split("=")(0)
                                 Case "%SID"
@@ -263,7 +263,7 @@ Partial Public Class UDS_Data_Layer
                             Try
                                 'note:  Exception 8002 can be not taken for comment line that expected commented out by @//! @//! @//! @//!
                                 CurLine = CurLine.Replace("//", "@")
-                                CurLine = CurLine.Split("@")(0)
+                                CurLine = CurLine.Split("@")(0).Trim
                             Catch ex As Exception
                                 Application.DoEvents()
                             End Try

@@ -458,7 +458,7 @@ Public Class UDS_Data_Layer
             ' The match ignores case and must cover the whole description. If descriptions repeat,
             ' the earliest entry wins. With no list or no match, the result is an empty string.
             If sStr = Diag Then
-                sDiagCode = "00" + Trim(UDS_abDiag_Mode.Item(i).DM_Mode)
+                sDiagCode = "00" + Hex(UDS_abDiag_Mode.Item(i).DM_Mode)
                 sDiagCode = Strings.Right(sDiagCode, 2)
                 Exit For
             End If

@@ -183,6 +183,18 @@ Public Class BootloaderTests
         End Using
     End Sub
 
+    ''' <summary>The Extended step sends the definition file's session code in hex, also above 09.</summary>
+    <Fact>
+    Public Sub ExtendedSessionStepSendsTheCodeInHex()
+        Using ecu As New EcuProcess(), app As New AppHost(NewWorkDir(), {WriteFile("flash.ini", FlashIni.Replace("%DiagMode=03,Extended", "%DiagMode=60,Extended"))})
+            app.GoOnline()
+            app.Ui(Sub() app.Form.MenuShowBootloaderPanel.PerformClick())
+            Steps(app, "btnFlashSetExtendedSession")
+            Assert.Contains("RX 7E0: 10 60", ecu.Output)
+            app.Ui(Sub() app.Form.btnBootloaderOpExit.PerformClick())
+        End Using
+    End Sub
+
     <Fact>
     Public Sub RoutineAndDownloadButtonsEraseWriteAndCheckTheSegments()
         Using b As New Bench()

@@ -30,6 +30,35 @@ Public Class DiagnosticTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Lines inside service and NAK blocks may be indented or end in spaces or comments, the end
+    ''' marker too, and the keys after them still count; %SecurityFunction takes spaces around '='.
+    ''' </summary>
+    <Fact>
+    Public Sub BlockLinesMayBeIndentedOrCommentedAndLaterKeysStillCount()
+        Dim ini = DemoIni & "%NAK
+%NAKCode=22,conditionsNotCorrect // not ready
+%End // NAK codes
+%Service=ECUReset
+  %SID=11
+%Parameter=01
+%Descriptor=Reset type
+%End // ECUReset
+%Service=TesterPresent
+%SID=3E
+%Parameter=00
+%Descriptor=Sub-function
+%End
+%SecurityFunction = on
+"
+        Using app As New AppHost(NewWorkDir(), {WriteFile("demo.ini", ini)})
+            Assert.Equal(7, app.Ui(Function() app.Form.ComBox_Service_ID.Items.Count))
+            app.Pick(app.Form.ComBox_Service_ID, 5)
+            Assert.Equal("11", app.Ui(Function() app.Form.TB_ServiceID.Text))
+            Assert.True(app.Ui(Function() app.Form.Bkup_SecurityFunction))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub ExecuteDecodesRepliesByTheOptionTagsAndNamesNegativeReplies()
         Using ecu As New EcuProcess(), app = Start(ecu)
