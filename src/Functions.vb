@@ -52,7 +52,8 @@ Module Functions
             Canlib.canInitializeLibrary()
             hnd0 = Canlib.canOpenChannel(hwChan, 0)
 
-            Return True
+            ' A negative handle is canOpenChannel's error status.
+            Return hnd0 >= 0
 
         End If
 

@@ -236,7 +236,8 @@ Module Kvaser_Functions
     ''' </summary>
     Function setNotify(ByVal win_handle As IntPtr) As Boolean
         can_status = Canlib.canSetNotify(hnd0, win_handle, Canlib.canNOTIFY_RX)
-
+        If can_status <> Canlib.canStatus.canOK Then Return False
+        Return True
     End Function
 
     Function resetCANBUS() As Boolean
@@ -260,7 +261,6 @@ Module Kvaser_Functions
     ''' </summary>
     Function CAN_Write(ByVal id As Integer, ByVal dlc As Integer, ByVal msg As Byte(), ByVal flag As Integer) As Boolean
         can_status = Canlib.canWrite(hnd0, id, msg, dlc, flag)
-        Canlib.canFlushTransmitQueue(hnd0)
         If can_status <> Canlib.canStatus.canOK Then Return False
         Return True
     End Function

@@ -295,7 +295,7 @@ Public Class UDS_Process_Layer
                 Case &H7F
                     str_receive_msg = "Nak " + str_receive_msg
                     Form1.TxReplyStr = "Nak " + Form1.TxReplyStr
-                    If Mid(str_receive_msg, 8, 11) = "03 7F 36 24" Then
+                    If Mid(str_receive_msg, 10, 11) = "03 7F 36 24" Then
                         str_receive_msg = str_receive_msg + lExtraTxtNak
                     End If
                     str_receive_msg = str_receive_msg + Get_NAK_Response(receive_msg)
@@ -692,12 +692,12 @@ Public Class UDS_Process_Layer
                             lBitCnt = UBound(lBitDef)
                             If lBitCnt = 1 Then
                                 ' The number before '=' is the bit position in the extracted
-                                ' value, but the printed "bitN" is the entry's place in the list.
-                                ' Example: "{15=Fault}" tests 0x8000 yet prints " - bit 0: Fault".
+                                ' value, and the printed "bitN" names it. Example: "{15=Fault}"
+                                ' tests 0x8000 and prints " - bit 15: Fault".
                                 ' Entries without exactly one '=' are skipped.
                                 lBitMask = Convert.ToInt32(lBitDef(0))
                                 lBitMask = 1 << lBitMask
-                                lTmpExtract = lTmpExtract & vbCrLf & Space(7) & " - bit" & Str(lLst2) & ": " & Trim(lBitDef(1))
+                                lTmpExtract = lTmpExtract & vbCrLf & Space(7) & " - bit" & Str(Convert.ToInt32(lBitDef(0))) & ": " & Trim(lBitDef(1))
                                 If (lAddr And lBitMask) <> 0 Then
                                     lTmpExtract = lTmpExtract & " = 1"
                                 Else

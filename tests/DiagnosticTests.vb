@@ -73,8 +73,8 @@ Public Class DiagnosticTests
             Assert.Contains("Temp = 50 degC", log)
             Assert.Contains("BCD: {20-18-01-01}", log)
             Assert.Contains("Mode = on", log)
-            Assert.Contains("- bit 0: b1 = 1", log)
-            Assert.Contains("- bit 1: b2 = 0", log)
+            Assert.Contains("- bit 1: b1 = 1", log)
+            Assert.Contains("- bit 2: b2 = 0", log)
             Assert.Contains("Nak >>   03 7F 22 31 (requestOutOfRange)", log)
         End Using
     End Sub
@@ -132,6 +132,18 @@ Public Class DiagnosticTests
                    End Sub)
             canlibCLSNET.Canlib.canClose(node)
             Assert.Equal(String.Join(vbCrLf, {"0", "4", "3", "232,1,2,3,4,5,6,7", "2", ""}), app.Log())
+        End Using
+    End Sub
+
+    ''' <summary>Opening an absent channel reports failure; the receive notice on the online channel reports success.</summary>
+    <Fact>
+    Public Sub ChannelCallsReportTheirOutcome()
+        Using app As New AppHost(NewWorkDir(), {WriteFile("demo.ini", DemoIni)})
+            app.GoOnline()
+            Assert.True(app.Ui(Function() Kvaser_Functions.setNotify(app.Form.Handle)))
+            Dim online = Functions.hnd0
+            Assert.False(Functions.InitDriverMan(99, 0))
+            Functions.hnd0 = online
         End Using
     End Sub
 
