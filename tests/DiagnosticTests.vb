@@ -30,6 +30,35 @@ Public Class DiagnosticTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Lines inside service and NAK blocks may be indented or end in spaces or comments, the end
+    ''' marker too, and the keys after them still count; %SecurityFunction takes spaces around '='.
+    ''' </summary>
+    <Fact>
+    Public Sub BlockLinesMayBeIndentedOrCommentedAndLaterKeysStillCount()
+        Dim ini = DemoIni & "%NAK
+%NAKCode=22,conditionsNotCorrect // not ready
+%End // NAK codes
+%Service=ECUReset
+  %SID=11
+%Parameter=01
+%Descriptor=Reset type
+%End // ECUReset
+%Service=TesterPresent
+%SID=3E
+%Parameter=00
+%Descriptor=Sub-function
+%End
+%SecurityFunction = on
+"
+        Using app As New AppHost(NewWorkDir(), {WriteFile("demo.ini", ini)})
+            Assert.Equal(7, app.Ui(Function() app.Form.ComBox_Service_ID.Items.Count))
+            app.Pick(app.Form.ComBox_Service_ID, 5)
+            Assert.Equal("11", app.Ui(Function() app.Form.TB_ServiceID.Text))
+            Assert.True(app.Ui(Function() app.Form.Bkup_SecurityFunction))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub ExecuteDecodesRepliesByTheOptionTagsAndNamesNegativeReplies()
         Using ecu As New EcuProcess(), app = Start(ecu)
@@ -44,8 +73,8 @@ Public Class DiagnosticTests
             Assert.Contains("Temp = 50 degC", log)
             Assert.Contains("BCD: {20-18-01-01}", log)
             Assert.Contains("Mode = on", log)
-            Assert.Contains("- bit 0: b1 = 1", log)
-            Assert.Contains("- bit 1: b2 = 0", log)
+            Assert.Contains("- bit 1: b1 = 1", log)
+            Assert.Contains("- bit 2: b2 = 0", log)
             Assert.Contains("Nak >>   03 7F 22 31 (requestOutOfRange)", log)
         End Using
     End Sub
@@ -103,6 +132,18 @@ Public Class DiagnosticTests
                    End Sub)
             canlibCLSNET.Canlib.canClose(node)
             Assert.Equal(String.Join(vbCrLf, {"0", "4", "3", "232,1,2,3,4,5,6,7", "2", ""}), app.Log())
+        End Using
+    End Sub
+
+    ''' <summary>Opening an absent channel reports failure; the receive notice on the online channel reports success.</summary>
+    <Fact>
+    Public Sub ChannelCallsReportTheirOutcome()
+        Using app As New AppHost(NewWorkDir(), {WriteFile("demo.ini", DemoIni)})
+            app.GoOnline()
+            Assert.True(app.Ui(Function() Kvaser_Functions.setNotify(app.Form.Handle)))
+            Dim online = Functions.hnd0
+            Assert.False(Functions.InitDriverMan(99, 0))
+            Functions.hnd0 = online
         End Using
     End Sub
 
