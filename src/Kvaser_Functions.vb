@@ -261,6 +261,9 @@ Module Kvaser_Functions
     ''' </summary>
     Function CAN_Write(ByVal id As Integer, ByVal dlc As Integer, ByVal msg As Byte(), ByVal flag As Integer) As Boolean
         can_status = Canlib.canWrite(hnd0, id, msg, dlc, flag)
+        ' Waits until the frame has left, so the flush drops nothing that was just queued.
+        If can_status = Canlib.canStatus.canOK Then can_status = Canlib.canWriteSync(hnd0, 100)
+        Canlib.canFlushTransmitQueue(hnd0)
         If can_status <> Canlib.canStatus.canOK Then Return False
         Return True
     End Function

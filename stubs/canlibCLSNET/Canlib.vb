@@ -476,6 +476,12 @@ Namespace canlibCLSNET
             Return canStatus.canOK
         End Function
 
+        ''' <summary>canWrite sends at once, so there is never a frame to wait for.</summary>
+        Public Shared Function canWriteSync(handle As Integer, timeout As Long) As canStatus
+            If FindNode(handle) Is Nothing Then Return canStatus.canERR_INVHANDLE
+            Return canStatus.canOK
+        End Function
+
         ''' <summary>canWrite sends at once, so the transmit queue is always empty.</summary>
         Public Shared Function canFlushTransmitQueue(handle As Integer) As canStatus
             If FindNode(handle) Is Nothing Then Return canStatus.canERR_INVHANDLE
