@@ -46,8 +46,8 @@ Partial Public Class Form1
     ''' <summary>
     ''' Runs the current command once for each combination of the combo boxes, walking them in order
     ''' from UDS_Diag_ComboBox_Data(0) to (5). A level with items is walked in full, and a command
-    ''' is sent only on reaching a level whose combo is empty. If combo 0 is empty, the command is
-    ''' sent once with no wait afterwards.
+    ''' is sent on reaching a level whose combo is empty, or for each item of combo 5. If combo 0
+    ''' is empty, the command is sent once with no wait afterwards.
     ''' </summary>
     Private Sub btnExeAllOption_Click(sender As Object, e As EventArgs) Handles btnExeAllOption.Click
         If Not isOnline Then
@@ -73,6 +73,11 @@ Partial Public Class Form1
                                                 If UDS_Diag_ComboBox_Data(5).Items.Count > 0 Then
                                                     For p As Int32 = 0 To UDS_Diag_ComboBox_Data(5).Items.Count - 1 Step 1
                                                         UDS_Diag_ComboBox_Data(5).SelectedIndex = p
+                                                        BTN_ExecuteCommand_Click(sender, e)
+                                                        Dim temp As Integer = GetTickCount + data_layer.Get_Seperate_Time()
+                                                        While (GetTickCount() < temp)
+                                                            Application.DoEvents()
+                                                        End While
                                                     Next
                                                 Else
                                                     BTN_ExecuteCommand_Click(sender, e)
@@ -184,8 +189,12 @@ err:    TB_TesterTxIDAlt.Text = "0000"
 
     Private Sub TB_TesterRxID_TextChanged(sender As Object, e As EventArgs) Handles TB_TesterRxID.TextChanged
         ' Runs on every edit of the box, including each keystroke and the rewrite in the KeyDown
-        ' handler. The same ID is passed as both setFilter arguments.
-        Call setFilter(Convert.ToUInt32(TB_TesterRxID.Text, 16), Convert.ToUInt32(TB_TesterRxID.Text, 16))
+        ' handler. The same ID is passed as both setFilter arguments. Text that is not yet a hex
+        ' ID (an empty box, a typo) leaves the filter as it was.
+        Dim iAddr As UInt32
+        If UInt32.TryParse(TB_TesterRxID.Text, Globalization.NumberStyles.HexNumber, Nothing, iAddr) Then
+            Call setFilter(iAddr, iAddr)
+        End If
     End Sub
 
     Private Sub MenuItem2_Click(sender As Object, e As EventArgs) Handles OnlineToolStripMenuItem.Click
@@ -424,7 +433,7 @@ err:    TB_TesterTxIDAlt.Text = "0000"
         Dim iAddr As Int32 = 0, iLen As Int32 = 0
 
         iLen = CInt(Val(txtRdEELen.Text))
-        If iLen > 16 Then
+        If iLen < 1 Or iLen > 16 Then
             MsgBox("Invalid length, please enter 1 to 16 in decimal number")
             Exit Sub
         End If
@@ -450,7 +459,7 @@ err:    TB_TesterTxIDAlt.Text = "0000"
         Dim iAddr As Int32 = 0, iLen As Int32 = 0
 
         iLen = CInt(Val(txtRdEELen.Text))
-        If iLen > 16 Then
+        If iLen < 1 Or iLen > 16 Then
             MsgBox("Invalid length, please enter 1 to 16 in decimal number")
             Exit Sub
         End If
@@ -474,7 +483,7 @@ err:    TB_TesterTxIDAlt.Text = "0000"
         Dim iAddr As Int32 = 0, iLen As Int32 = 0
 
         iLen = CInt(Val(txtRdEELen.Text))
-        If iLen > 16 Then
+        If iLen < 1 Or iLen > 16 Then
             MsgBox("Invalid length, please enter 1 to 16 in decimal number")
             Exit Sub
         End If
@@ -533,10 +542,12 @@ err:    TB_TesterTxIDAlt.Text = "0000"
         b_byteToSend = Mid(SupplierAccessCode, 5, 2)
         a_byteToSend = Mid(SupplierAccessCode, 7, 2)
 
-        sOutputByteStr = sOutputByteStr.Replace("B3", d_byteToSend)
-        sOutputByteStr = sOutputByteStr.Replace("B2", c_byteToSend)
-        sOutputByteStr = sOutputByteStr.Replace("B1", b_byteToSend)
-        sOutputByteStr = sOutputByteStr.Replace("B0", a_byteToSend)
+        ' The tags become placeholders first, so a code byte such as B1 is not replaced again.
+        sOutputByteStr = sOutputByteStr.Replace("B3", "{3}")
+        sOutputByteStr = sOutputByteStr.Replace("B2", "{2}")
+        sOutputByteStr = sOutputByteStr.Replace("B1", "{1}")
+        sOutputByteStr = sOutputByteStr.Replace("B0", "{0}")
+        sOutputByteStr = String.Format(sOutputByteStr, a_byteToSend, b_byteToSend, c_byteToSend, d_byteToSend)
 
         'Add Length to Byte String - Note terminator
         sOutputByteStr = Flash_sAddDataLen(sOutputByteStr)

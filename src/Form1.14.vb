@@ -259,13 +259,14 @@ Partial Public Class Form1
                     Try
 
                         ' The old destination is removed before the copy. If this fails with an
-                        ' IOException, the import stops before FileCopy, leaving the key DLL
-                        ' closed by the earlier call.
+                        ' IOException, the import stops with a message before FileCopy, leaving
+                        ' the key DLL closed by the earlier call.
                         Kill(sNewDLLFN) ' Delete the destination file
 
                     Catch ex As System.IO.IOException
                         System.Console.WriteLine("{0}: The delete target file operation could " _
                                                  & "not be performed because the specified part of the file is locked.", ex.GetType().Name)
+                        MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Warning")
 
                         Exit Sub
 
@@ -356,9 +357,8 @@ Partial Public Class Form1
 
         Else
 
-            ' On a failed load both the folder and the file name are cleared, and automatic key
+            ' On a failed load the file name is cleared (the key folder stays), and automatic key
             ' generation is unchecked and hidden.
-            DLLFileOpenDirectory = Nothing
             DLLKeyFileName = Nothing
             lblDLLKeyFile.Text = "Key File:  Not Loaded"
             chkAutoGenKey.Checked = False

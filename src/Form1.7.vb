@@ -71,10 +71,10 @@ Partial Public Class Form1
             Next
 
             'Fill Option byte with 00 in the UDS diag form
-            For kk = 1 To Val(ByteFormat) - 2
+            For kk = 1 To Val("&H" & ByteFormat) - 2
                 ' ByteFormat is "00" plus the hex of the entry count + 1, so 3 entries give "004":
-                ' format byte "04", and bytes 1 to 2 set to "00". Val reads the string as decimal
-                ' digits. Entry 0 is never filled here.
+                ' format byte "04", and bytes 1 to 2 set to "00"; 9 entries give "00A" and bytes 1
+                ' to 8. Val reads the string as hex. Entry 0 is never filled here.
                 UDS_Diag_Option_Data(kk).Text = "00"
             Next
 
@@ -189,9 +189,10 @@ Partial Public Class Form1
                         Next
 
                     Catch ex As Exception
-                        ' Any error ends option building with no message; controls already filled
+                        ' Any error ends option building with a message; controls already filled
                         ' stay visible.
                         Application.DoEvents()
+                        MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Warning")
                     End Try
 
                 End If

@@ -208,8 +208,8 @@ Partial Public Class Form1
             ' already shown.
             Call TB_TesterRxID_TextChanged(sender, e)
 
-            'assign tester present timeout 2sec = 4 time * (1 timer counter * 500ms)
-            UDS_bTesterPresentTimer500ms = CInt(data_layer.Get_Tester_Present() / 500)
+            'assign tester present interval: half the timeout in 500ms ticks, 4000ms = 4 ticks (2sec)
+            UDS_bTesterPresentIntervalTime = CInt(data_layer.Get_Tester_Present() / 500 / 2)
             process_layer = New UDS_Process_Layer(data_layer)
             ComBox_Service_ID.DataSource = data_layer.Get_Service_Data
             ComBox_Service_ID.DisplayMember = "DSD_Name"

@@ -176,9 +176,9 @@ Public Class FormFP
 
     ''' <summary>
     ''' Builds the fingerprint byte list from the text between { and } in the OEM command template,
-    ''' or from the whole template if it has no braces. Each comma token that exactly matches a
-    ''' field name (spaces included) becomes that field's hex bytes. Any other token passes through
-    ''' unchanged. With mismatched braces, a warning is shown and an "Err:" string is returned
+    ''' or from the whole template if it has no braces. Each comma token that, without its outer
+    ''' spaces, matches a field name becomes that field's hex bytes. Any other token passes through
+    ''' without its outer spaces. With mismatched braces, a warning is shown and an "Err:" string is returned
     ''' instead of bytes.
     ''' </summary>
     Private Function SortFPDataString() As String
@@ -216,7 +216,7 @@ Public Class FormFP
 
         fn = lvFingerPrintData.Items.Count - 1
         For nFieldIdx = 0 To nEndCharIdx
-            sToken = ManEnterFD(nFieldIdx)
+            sToken = Trim(ManEnterFD(nFieldIdx))
             FieldDesc = ""
             For nStartCharIdx = 0 To fn
                 FieldName = lvFingerPrintData.Items(nStartCharIdx).SubItems(nColFieldDesc).Text
@@ -225,7 +225,7 @@ Public Class FormFP
                 DataLen = lvFingerPrintData.Items(nStartCharIdx).SubItems(nColDataLen).Text
 
                 If sToken = FieldName Then
-                    ByteLen = ToInt32(DataLen)
+                    ByteLen = Val(DataLen)
                     ' An unknown type leaves FieldDesc empty, so the token is emitted literally,
                     ' as if no field matched.
                     Select Case DataType
@@ -369,14 +369,17 @@ Public Class FormFP
 
     ''' <summary>
     ''' Moves the row by swapping column text rather than the ListViewItem objects. Selection and
-    ''' focus follow the row, and the change flag is set only when a swap happens. FocusedItem must
-    ''' not be Nothing.
+    ''' focus follow the row, and the change flag is set only when a swap happens. With no focused
+    ''' row nothing moves.
     ''' </summary>
     Private Sub ItemMoveUp()
         Dim t(3) As String
         Dim tn As Integer, fn As Integer
 
         tn = lvFingerPrintData.Items.Count
+        If lvFingerPrintData.FocusedItem Is Nothing Then
+            Exit Sub
+        End If
         fn = lvFingerPrintData.FocusedItem.Index
 
         If fn > 0 Then
@@ -408,6 +411,9 @@ Public Class FormFP
         Dim tn As Integer, fn As Integer
 
         tn = lvFingerPrintData.Items.Count - 1
+        If lvFingerPrintData.FocusedItem Is Nothing Then
+            Exit Sub
+        End If
         fn = lvFingerPrintData.FocusedItem.Index
 
         If fn < tn Then
@@ -537,6 +543,9 @@ Public Class FormFP
     Private Sub btnUpdate_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnUpdate.Click
         Dim item As Integer
 
+        If lvFingerPrintData.FocusedItem Is Nothing Then
+            Exit Sub
+        End If
         item = lvFingerPrintData.FocusedItem.Index
         UpdateSelectedItem(item)
         updateCmdStr()

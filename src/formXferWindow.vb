@@ -29,7 +29,11 @@ Public Class formXferWindow
             strCopytext = strCopytext & richtxtboxDisplay.Lines(IntCount) & vbCr & vbLf
         Next
 
-        Clipboard.SetText(strCopytext, TextDataFormat.UnicodeText)
+        ' Clipboard.SetText throws on an empty string, so an empty display leaves the clipboard
+        ' unchanged.
+        If strCopytext <> "" Then
+            Clipboard.SetText(strCopytext, TextDataFormat.UnicodeText)
+        End If
 
 
     End Sub

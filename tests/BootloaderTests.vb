@@ -361,6 +361,35 @@ Public Class BootloaderTests
     End Sub
 
     <Fact>
+    Public Sub FingerPrintEditorTakesSpacedFieldsABlankLengthAndAnEmptyList()
+        Using app As New AppHost(NewWorkDir(), {WriteFile("flash.ini", FlashIni.Replace("{ProgDate,TesterID}", "{ProgDate, TesterID}"))})
+            app.Ui(Sub() app.Form.MenuShowBootloaderPanel.PerformClick())
+            Dim fp = app.Ui(Function() WT_UDS_CAN_Diagnostic_Tool.My.MyProject.Forms.FormFP)
+            Dim d = Today("yyMMdd").Replace(" ", ",")
+            Assert.Equal("{" & d & ",00}", app.Ui(Function() fp.lblManualEntryStr.Text))
+            ' A blank length gives the field no bytes; with no row left, Up, Down and Update do nothing.
+            app.Ui(Sub()
+                       fp.lvFingerPrintData.Items(1).Focused = True
+                       fp.lvFingerPrintData.Items(1).Selected = True
+                       fp.txtFieldDesc.Text = "TesterID"
+                       fp.rbTypeNumeral.Checked = True
+                       fp.txtByteLength.Text = ""
+                       fp.btnUpdate.PerformClick()
+                   End Sub)
+            Assert.Equal("{" & d & ",TesterID}", app.Ui(Function() fp.lblManualEntryStr.Text))
+            app.Ui(Sub()
+                       fp.btnRemove.PerformClick()
+                       fp.btnRemove.PerformClick()
+                       fp.btnUp.PerformClick()
+                       fp.btnDown.PerformClick()
+                       fp.btnUpdate.PerformClick()
+                   End Sub)
+            Assert.Equal("{ProgDate,TesterID}", app.Ui(Function() fp.lblManualEntryStr.Text))
+            app.Ui(Sub() app.Form.btnBootloaderOpExit.PerformClick())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TransferWindowCopiesSelectsAllAndClears()
         Using app As New AppHost(NewWorkDir())
             Dim xfer = BootloaderTests.Xfer(app)
@@ -384,6 +413,9 @@ Public Class BootloaderTests
             Assert.StartsWith("one", app.Ui(Function() Clipboard.GetText()))
             app.Ui(Sub() xfer.BTN_Clear_Mess1.PerformClick())
             Assert.Equal("", app.Ui(Function() xfer.richtxtboxDisplay.Text))
+            ' Copying the empty display leaves the clipboard as it was.
+            app.Ui(Sub() xfer.BTN_Save_MessToClipboard.PerformClick())
+            Assert.StartsWith("one", app.Ui(Function() Clipboard.GetText()))
             app.Ui(Sub() xfer.Close())
         End Using
     End Sub

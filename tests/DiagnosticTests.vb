@@ -1,5 +1,28 @@
 ''' <summary>Diagnostic requests against the ECU stand-in (issue 4).</summary>
 Public Class DiagnosticTests
+    ''' <summary>DemoIni with a service of six option combos and one of nine entries holding a bit option.</summary>
+    Private Const OptionsIni As String = DemoIni & "%Service=IOControl
+%SID=2F
+%option1=01,A1,Byte
+%option2=01,B1,Byte
+%option2=02,B2,Byte
+%option3=03,C1,Byte
+%option4=04,D1,Byte
+%option5=05,E1,Byte
+%option6=01,F1,Byte
+%option6=02,F2,Byte
+%option6=03,F3,Byte
+%Parameter=%option1,%option2,%option3,%option4,%option5,%option6
+%Descriptor=A,B,C,D,E,F
+%End
+%Service=LongIOControl
+%SID=2F
+%option1=01,Bit0,Bit
+%Parameter=F4,%option1,01,02,03,04,05,06,07
+%Descriptor=DID,Bits,B1,B2,B3,B4,B5,B6,B7
+%End
+"
+
     Private Shared Function Start(ByVal ecu As EcuProcess) As AppHost
         Dim app As New AppHost(NewWorkDir(), {WriteFile("demo.ini", DemoIni)})
         app.GoOnline()
@@ -56,6 +79,19 @@ Public Class DiagnosticTests
             app.Pick(app.Form.ComBox_Service_ID, 0)
             app.Ui(Sub() app.Form.btnExeAllOption.PerformClick())
             Assert.Equal(5, Regex.Matches(ecu.Output, "RX 7E0: 22 F").Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExecuteAllWalksAllSixCombosAndNineEntriesKeepTheBitOptionByte()
+        Using ecu As New EcuProcess(), app As New AppHost(NewWorkDir(), {WriteFile("opt.ini", OptionsIni)})
+            app.GoOnline()
+            ' Nine entries give format byte 0A; the unticked bit option goes out as 00.
+            Execute(app, 6)
+            app.Pick(app.Form.ComBox_Service_ID, 5)
+            app.Ui(Sub() app.Form.btnExeAllOption.PerformClick())
+            Assert.Contains("RX 7E0: 2F F4 00 01 02 03 04 05 06 07" & vbLf, ecu.Output)
+            Assert.Equal(6, Regex.Matches(ecu.Output, "RX 7E0: 2F 01 0[12] 03 04 05 0[123]").Count)
         End Using
     End Sub
 
@@ -126,6 +162,23 @@ Public Class DiagnosticTests
     End Sub
 
     <Fact>
+    Public Sub TesterPresentWithoutAnIntervalKeyUsesTheDefaultInterval()
+        ' With no %TesterPresentInterval the data layer's 5000 ms applies: one request every 2.5 s.
+        Using ecu As New EcuProcess(), app As New AppHost(NewWorkDir(), {WriteFile("demo.ini", DemoIni.Replace("%TesterPresentInterval=1000", "//"))})
+            app.GoOnline()
+            app.Ui(Sub()
+                       app.Form.optTesterPresentWithResp.Checked = True
+                       app.Form.chkboxTesterPresentEnable.Checked = True
+                   End Sub)
+            app.Pump(1800)
+            Assert.DoesNotContain("RX 7E0: 3E 00", ecu.Output)
+            app.Pump(2200)
+            Assert.Contains("RX 7E0: 3E 00", ecu.Output)
+            app.Ui(Sub() app.Form.chkboxTesterPresentEnable.Checked = False)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DtcButtonsReadCountCurrentAllWithTheirNamesAndClear()
         Using ecu As New EcuProcess(), app = Start(ecu)
             app.Ui(Sub()
@@ -179,6 +232,15 @@ Public Class DiagnosticTests
                    End Sub)
             Execute(app, 0, 1)
             Assert.Contains("Time Out", app.Log())
+            ' Clearing the box or a typo in it is no ID yet; Enter sets the box and the ID again.
+            app.Ui(Sub()
+                       app.Form.TB_TesterRxID.Text = ""
+                       app.Form.TB_TesterRxID.Text = "7X"
+                       app.Form.TB_TesterRxID.Text = "7E8"
+                       Raise(app.Form.TB_TesterRxID, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+                   End Sub)
+            Execute(app, 0, 1)
+            Assert.Contains("Speed = 50 km/h", app.Log())
         End Using
     End Sub
 

@@ -158,6 +158,10 @@ Public Class SecurityTests
             Assert.Contains("RX 7E0: BB 01 1A 2B 3C 4D", EcuSaid(ecu, "RX 7E0: BB"))
             Assert.Contains("Req >>   06,BB,01,1A,2B,3C,4D", app.Log())
             Assert.Contains("Ack >>   06 FB 01 1A 2B 3C 4D", app.Log())
+            ' A code byte that reads like a later tag is sent as typed.
+            app.Ui(Sub() app.Form.txtSupplierAccessCode.Text = "B1B2B3B0")
+            Click(app, app.Form.btnSupplierAccessCodeSend)
+            Assert.Contains("RX 7E0: BB 01 B1 B2 B3 B0", EcuSaid(ecu, "RX 7E0: BB 01 B"))
         End Using
     End Sub
 
