@@ -232,10 +232,12 @@ Public Class DiagnosticTests
                    End Sub)
             Execute(app, 0, 1)
             Assert.Contains("Time Out", app.Log())
-            ' Clearing the box or a typo in it is no ID yet; Enter sets the box and the ID again.
+            ' Clearing the box or a typo in it is no ID yet (Read Rx Frame reads nothing); Enter sets
+            ' the box and the ID again.
             app.Ui(Sub()
                        app.Form.TB_TesterRxID.Text = ""
                        app.Form.TB_TesterRxID.Text = "7X"
+                       app.Form.Button2.PerformClick()
                        app.Form.TB_TesterRxID.Text = "7E8"
                        Raise(app.Form.TB_TesterRxID, "OnKeyDown", New KeyEventArgs(Keys.Enter))
                    End Sub)
