@@ -178,8 +178,8 @@ Public Class FormFP
     ''' Builds the fingerprint byte list from the text between { and } in the OEM command template,
     ''' or from the whole template if it has no braces. Each comma token that, without its outer
     ''' spaces, matches a field name becomes that field's hex bytes. Any other token passes through
-    ''' without its outer spaces. With mismatched braces, a warning is shown and an "Err:" string is returned
-    ''' instead of bytes.
+    ''' without its outer spaces. With mismatched braces, a warning is shown and an "Err:" string is
+    ''' returned instead of bytes.
     ''' </summary>
     Private Function SortFPDataString() As String
         Dim ManEnterFD() As String
@@ -225,6 +225,7 @@ Public Class FormFP
                 DataLen = lvFingerPrintData.Items(nStartCharIdx).SubItems(nColDataLen).Text
 
                 If sToken = FieldName Then
+                    ' Val gives 0 for a blank or non-numeric length instead of throwing.
                     ByteLen = Val(DataLen)
                     ' An unknown type leaves FieldDesc empty, so the token is emitted literally,
                     ' as if no field matched.
