@@ -208,8 +208,8 @@ Partial Public Class Form1
             ' already shown.
             Call TB_TesterRxID_TextChanged(sender, e)
 
-            'assign tester present timeout 2sec = 4 time * (1 timer counter * 500ms)
-            UDS_bTesterPresentTimer500ms = CInt(data_layer.Get_Tester_Present() / 500)
+            'assign tester present interval: half the timeout in 500ms ticks, 4000ms = 4 ticks (2sec)
+            UDS_bTesterPresentIntervalTime = CInt(data_layer.Get_Tester_Present() / 500 / 2)
             process_layer = New UDS_Process_Layer(data_layer)
             ComBox_Service_ID.DataSource = data_layer.Get_Service_Data
             ComBox_Service_ID.DisplayMember = "DSD_Name"
@@ -710,9 +710,10 @@ Partial Public Class Form1
 
     Private Sub Button2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button2.Click
         Dim tmpCanMsg As can_msg
-        ' The RX ID text is read as hex, e.g. 7E8 becomes 2024; text that is not hex makes CInt
-        ' throw.
-        If (ScanMsg(CInt("&H" + Trim(TB_TesterRxID.Text)))) Then
+        Dim iRxID As UInt32
+        ' The RX ID text is read as hex, e.g. 7E8 becomes 2024; text that is not hex reads no
+        ' frame.
+        If UInt32.TryParse(Trim(TB_TesterRxID.Text), Globalization.NumberStyles.HexNumber, Nothing, iRxID) AndAlso (ScanMsg(CInt(iRxID))) Then
             tmpCanMsg = RetriveMessage()
             ' Received bytes are printed in decimal, unlike the hex frame view.
             RichTextBox_Result.AppendText(tmpCanMsg.data(0).ToString + "," + tmpCanMsg.data(1).ToString + "," + tmpCanMsg.data(2).ToString + "," + tmpCanMsg.data(3).ToString + "," + tmpCanMsg.data(4).ToString + "," + tmpCanMsg.data(5).ToString + "," + tmpCanMsg.data(6).ToString + "," + tmpCanMsg.data(7).ToString + vbCrLf)
