@@ -357,8 +357,9 @@ Partial Public Class Form1
 
         Else
 
-            ' On a failed load the file name is cleared (the key folder stays), and automatic key
+            ' On a failed load both the folder and the file name are cleared, and automatic key
             ' generation is unchecked and hidden.
+            DLLFileOpenDirectory = Nothing
             DLLKeyFileName = Nothing
             lblDLLKeyFile.Text = "Key File:  Not Loaded"
             chkAutoGenKey.Checked = False
