@@ -34,12 +34,13 @@ Partial Module Flash
 
         s = GetTimeString()
 
-        ' The watchdog is checked before the dispatch, so a step stuck waiting is reset here.
-        ' State 0 is left alone because case 0 keeps pushing the deadline forward.
+        ' The watchdog is checked before the dispatch, so a step stuck waiting is aborted here,
+        ' which also ends an automatic run. State 0 is left alone because case 0 keeps pushing
+        ' the deadline forward.
         If GetTickCount() > Flash_lWatchDogOp Then
             If Flash_bBootLoadOpCmd <> 0 Then
                 Form1.RichTextBox_Result.AppendText(vbNewLine & "Warning: Flash Communication Timeout! Operation aborted!" & vbNewLine) ' output to data window
-                Flash_vDownloadInit()
+                Flash_vAbort1BtnOperation("... 超时 Time Out !")
             End If
         End If
 
@@ -604,7 +605,7 @@ Partial Module Flash
 
         SecTime = Trim(Str(WaitTime))
         If WaitTime < 1000 Then
-            StrPrint = "0." & SecTime & " sec"
+            StrPrint = "0." & Right("00" & SecTime, 3) & " sec"
         Else
             i = Len(SecTime)
             ' For example, 2500 gives "2" & "." & "500", which reads "2.500 sec".

@@ -317,7 +317,7 @@ Partial Module Flash
                     If Mid(Flash_sECUReplyStr, 1, 6) = "Ack >>" And _
                         Mid(sData, 1, 14) = sHeadResult Then
                         sMsg = Mid(sData, 16, 2)
-                        ' 01 = OK (33), 02 = Busy, 03 = Fail
+                        ' 02 = Completed, 03 = In Progress (asked again); the stop reply then gives the result
                         If sMsg = "03" Then
                             Flash_bOpSubCmdSeq = 2
                         Else
@@ -475,7 +475,7 @@ Partial Module Flash
                     If Mid(Flash_sECUReplyStr, 1, 6) = "Ack >>" And _
                         Mid(sData, 1, 14) = sHeadResult Then
                         sMsg = Mid(sData, 16, 2)
-                        ' 01 = OK (33), 02 = Busy, 03 = Fail
+                        ' 02 = Completed, 03 = In Progress (asked again); the stop reply then gives the result
                         If sMsg = "03" Then
                             Flash_bOpSubCmdSeq = 2
                         Else

@@ -116,6 +116,7 @@ Partial Module Flash
                                     TempStr = "Warning: Byte length for the block size has exceeded 4 bytes. Cannot proceed!"
                                 End If
                                 Form1.DisplayStr(Space(7) & TempStr)
+                                bResult = OpErrGeneral
                             End If
                             If Treplysize <> "" Then       'Got the positive reply
                                 ' A zero block length falls back to the backup default, written
@@ -157,6 +158,7 @@ Partial Module Flash
                                 If Tint < 0 Or Tint > 65535 Then                    '*** Prevent values above 64k
                                     TempStr = "Warning: Transfer block size has exceeded 64K. Cannot proceed!"
                                     Form1.DisplayStr(Space(7) & TempStr)
+                                    bResult = OpErrGeneral
                                 Else
                                     Flash_iDLDataBlockXferSize = Tint - 2
                                     bResult = 0
@@ -189,7 +191,7 @@ Partial Module Flash
 
     ''' <summary>
     ''' Each step-0 call sends one Transfer Data block, and step 1 checks its ack. It returns 2 once
-    ''' the index passes the end address, 1 while step 1 has no fitting ack, otherwise 0 or OpErrGeneral.
+    ''' the index passes the end address, 1 while step 1 waits for the reply, otherwise 0 or OpErrGeneral.
     ''' </summary>
     Private Function Flash_iDownload_DataXfer(ByRef Flash_abBuffer() As Integer) As Integer
         '---------------------------------------------------
@@ -298,6 +300,9 @@ Partial Module Flash
                             ' Step 4 has no Case here, so the next call returns OpErrGeneral.
                             Flash_bOpSubCmdSeq = 4      ' Go exit so the user can try "ECU already in page mode"
                         End If
+                    Else                                ' A negative reply or "Time Out" fails the block
+                        Flash_iDownload_DataXfer = OpErrGeneral
+                        Flash_bOpSubCmdSeq = 4
                     End If
                 Else
                     Flash_bDataXferWatchDog = Flash_bDataXferWatchDog + 1

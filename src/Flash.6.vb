@@ -355,19 +355,22 @@ Module Flash
             SegBlockIdx = Flash_abBuffer(ScanIdx)
             If SegBlockIdx = &HFFFF Then
                 ' A block ends on the cell before the first FFFFh. The page byte of DataAddrStart
-                ' is ORed back, so stored addresses are full 32-bit values.
-                Flash_abScanSubSegTemp(SegIdx, 0) = StartAddrMasked Or xxmask
-                EndAddrMasked = ScanIdx - 1
-                Flash_abScanSubSegTemp(SegIdx, 1) = EndAddrMasked Or xxmask
-                SegIdx = SegIdx + 1
-                SegBlockIdx = UBound(Flash_abScanSubSegTemp)
-                ' When the table is full, the warning is shown and the sub returns without writing
-                ' a -1 after the last row.
-                If SegIdx > UBound(Flash_abScanSubSegTemp) Then
-                    Form1.DisplayStr(">> Warning: Loaded file has exceeded the number of partition segment allowed !")
-                    Exit Sub
+                ' is ORed back, so stored addresses are full 32-bit values. Unloaded cells at the
+                ' start of the range make no block.
+                If ScanIdx > StartAddrMasked Then
+                    Flash_abScanSubSegTemp(SegIdx, 0) = StartAddrMasked Or xxmask
+                    EndAddrMasked = ScanIdx - 1
+                    Flash_abScanSubSegTemp(SegIdx, 1) = EndAddrMasked Or xxmask
+                    SegIdx = SegIdx + 1
+                    SegBlockIdx = UBound(Flash_abScanSubSegTemp)
+                    ' When the table is full, the warning is shown and the sub returns without writing
+                    ' a -1 after the last row.
+                    If SegIdx > UBound(Flash_abScanSubSegTemp) Then
+                        Form1.DisplayStr(">> Warning: Loaded file has exceeded the number of partition segment allowed !")
+                        Exit Sub
+                    End If
+                    Flash_abScanSubSegTemp(SegIdx, 0) = -1
                 End If
-                Flash_abScanSubSegTemp(SegIdx, 0) = -1
                 ' This finds the next cell that is not FFFFh. ScanIdx is set one short because the
                 ' outer Next adds one, so the outer loop resumes on that cell.
                 For StartAddr = ScanIdx + 1 To EndIdx
@@ -377,15 +380,17 @@ Module Flash
                         Exit For
                     End If
                 Next StartAddr
+                ' No loaded cell up to the end: the -1 row already closes the table.
+                If StartAddr > EndIdx Then Exit Sub
             End If
         Next ScanIdx
         ' On normal exit the For leaves ScanIdx at EndIdx + 1, so the last block ends exactly at
-        ' the offset of DataAddrEnd.
+        ' the offset of DataAddrEnd. A last block in the table's last row leaves no room for -1.
         Flash_abScanSubSegTemp(SegIdx, 0) = StartAddrMasked Or xxmask
         EndAddrMasked = ScanIdx - 1
         Flash_abScanSubSegTemp(SegIdx, 1) = EndAddrMasked Or xxmask
         SegIdx = SegIdx + 1
-        Flash_abScanSubSegTemp(SegIdx, 0) = -1
+        If SegIdx <= UBound(Flash_abScanSubSegTemp) Then Flash_abScanSubSegTemp(SegIdx, 0) = -1
     End Sub
 
     Public Sub Flash_vDebugRefreshSeg(ByVal Type As Integer, ByRef AddrStart As Integer, ByRef AddrEnd As Integer)

@@ -342,12 +342,15 @@ Partial Module Flash
         Dim iLen As Integer
         Dim Y As String
         Y = ""
-        ' Replies arriving while the download timer is off are dropped.
+        ' Replies arriving while the download timer is off are dropped. An Ack is cut after its
+        ' last byte and the space after it, which the readers drop: "Ack >>   LL" takes 11
+        ' characters and each byte 3 more. The dump holds 15 bytes on its first line; a longer
+        ' reply keeps its layout.
         If (Form1.TimerDownloadOp.Enabled = True) Then
-            If (Mid(T, 5, 2) = "Ack >>") Then
+            If (Mid(T, 1, 6) = "Ack >>") Then
                 Y = Trim(Mid(T, 7, Len(T) - 7))
-                iLen = Val("&H" + Mid(T, 1, 2))
-                T = Mid(T, 1, iLen * 3 + 9)
+                iLen = Val("&H" + Split(Y, " ")(0))
+                If iLen < 16 Then T = Mid(T, 1, iLen * 3 + 12)
             End If
             Flash_sECUReplyStr = T
             Form1.lblDebugAck.Text = T

@@ -64,8 +64,8 @@ Public Class Form2
     'Bootloader Command Buffer
     Public Const nTreeViewSize As Integer = 8
     ''' <summary>
-    ''' VB bounds are inclusive, so this holds tabs 0 to 8 and slots 0 to 30. Each tab can pass at
-    ''' most 31 commands to a run.
+    ''' VB bounds are inclusive, so this holds tabs 0 to 8 and slots 0 to 30 at first. A run with
+    ''' a longer tab widens the slots to that tab's command count.
     ''' </summary>
     Dim abAutoCommands(nTreeViewSize, 30) As String
     ''' <summary>
@@ -873,6 +873,8 @@ Public Class Form2
         For i = 0 To nTreeViewSize - 1
             abAutoTabTitle(i, 0) = tvBootloader.Nodes(i).Text
             NodeCounts = tvBootloader.Nodes(i).Nodes.Count - 1
+            ' A tab of more commands than the slots widens the buffer for every tab.
+            If NodeCounts > UBound(abAutoCommands, 2) Then ReDim Preserve abAutoCommands(nTreeViewSize, NodeCounts)
 
             For j = 0 To NodeCounts
                 'Read Command'

@@ -180,6 +180,8 @@ Public Class BootloaderTests
             Assert.Contains("-Bootloader Software Identification  刷写软件版本号 = BL01.00", log)
             Assert.Contains("-Hardware Verion Number 硬件版本号 = HW01.00", log)
             Assert.Contains("-Software Verion Number 软件版本号 = SW01.02.03", log)
+            ' The last reply the flash steps read ends after its bytes, without the dump's ASCII column.
+            Assert.Matches("^Ack >>   ([0-9A-F]{2} )+$", b.App.Ui(Function() b.F.lblDebugAck.Text))
         End Using
     End Sub
 
@@ -402,10 +404,54 @@ Public Class BootloaderTests
             Steps(b.App, "btnFlashDownloadRequest", "btnFlashDownloadXferExit")
             Assert.Contains("- Routine Exit Parameter: 00 (Non-Inverted 8 bit Sum Checksum Not Match - 不对)", b.App.Log())
             Assert.Contains("...Request Fail 不成功!", WaitXfer(b.App, "Request Fail"))
-            ' A block after the exit is out of sequence (7F 36 24): the step ends on the 5.5 s watchdog.
+            ' A block after the exit is out of sequence (7F 36 24): the refusal fails the step at once.
             Steps(b.App, "btnFlashDownloadDataXfer")
             Assert.Contains("TX 7E8: 7F 36 24", b.Ecu.Output)
-            Assert.Contains("Warning: Flash Communication Timeout! Operation aborted!", b.App.Log())
+            Assert.Equal(2, Count(WaitXfer(b.App, "Request Fail"), "...Request Fail 不成功!"))
+            Assert.DoesNotContain("Warning: Flash Communication Timeout!", b.App.Log())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DownloadRequestWithABlockLengthAbove64KFails()
+        Using b As New Bench("--block-length=10002")
+            b.App.Ui(Sub() b.F.comboboxTab0.SelectedIndex = 0)
+            Steps(b.App, "btnDownloadAuto")
+            Assert.Contains("TX 7E8: 74 30 01 00 02", b.Ecu.Output)
+            Assert.Contains("Warning: Transfer block size has exceeded 64K. Cannot proceed!", b.App.Log())
+            Assert.Contains("...Request Fail 不成功!", WaitXfer(b.App, "Request Fail"))
+            Assert.DoesNotContain("RX 7E0: 36", b.Ecu.Output)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AutoFlashingStopsOnARefusedBlockAndOnAStepThatTimesOut()
+        Using b As New Bench("--fail-block=2")
+            RunSequence(b.App, "DataTab0=" & Form2.CmdDownLoadDataNoCRCCheck, "EndingTab=" & Form2.CmdECUColdReset)
+            Dim xfer = WaitXfer(b.App, "Operation Aborted")
+            Assert.Contains("TX 7E8: 7F 36 72", b.Ecu.Output)
+            Assert.Contains("...Request Fail 不成功!", xfer)
+            Assert.DoesNotContain("End of Auto Flashing", xfer)
+            Assert.DoesNotContain("RX 7E0: 11 01", b.Ecu.Output)
+        End Using
+        ' The OEM date read waits for its DID (7F 22 31 is no answer to it) until the 5.5 s watchdog.
+        Using b As New Bench("--drop-did=F15A")
+            RunSequence(b.App, "EndingTab=" & Form2.CmdReadOEMProgramDateCode, "EndingTab=" & Form2.CmdECUColdReset)
+            Dim xfer = WaitXfer(b.App, "Operation Aborted")
+            Assert.Contains("TX 7E8: 7F 22 31", b.Ecu.Output)
+            Assert.DoesNotContain("End of Auto Flashing", xfer)
+            Assert.DoesNotContain("RX 7E0: 11 01", b.Ecu.Output)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AutoFlashingRunsATabOfMoreThan31Commands()
+        Using b As New Bench()
+            ' 31 unticked waits, then a ticked session request as the 32nd command of the tab.
+            RunSequence(b.App, Enumerable.Repeat("StartupTab=" & Form2.CmdWait100ms & "-", 31).Concat({"StartupTab=" & Form2.CmdExtendedSession}).ToArray())
+            Dim xfer = WaitXfer(b.App, "End of Auto Flashing")
+            Assert.Contains("Startup Tab-Idx 31 : " & Form2.CmdExtendedSession, xfer)
+            Assert.Contains("RX 7E0: 10 03", b.Ecu.Output)
         End Using
     End Sub
 

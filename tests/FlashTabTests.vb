@@ -169,6 +169,18 @@ Public Class FlashTabTests
     End Sub
 
     <Fact>
+    Public Sub TwentyOneSegmentsFillTheSegmentTable()
+        WithPanel(Sub(app, f)
+                      ' One byte (5Ah) every 10h from 0100h: 21 segments take all 21 rows of the table.
+                      Dim rec = Function(k As Integer) ":01" & (&H100 + 16 * k).ToString("X4") & "005A" &
+                                    ((&H100 - ((1 + ((&H100 + 16 * k) >> 8) + (16 * k And &HFF) + &H5A) And &HFF)) And &HFF).ToString("X2")
+                      Load(app, 0, "21.hex", Enumerable.Range(0, 21).Select(rec).Concat({":00000001FF"}).ToArray())
+                      Assert.Contains("Segment 20: 0240h - 0240h", Log(app))
+                      Assert.Equal(21, app.Ui(Function() f.comboboxTab0.Items.Count))
+                  End Sub)
+    End Sub
+
+    <Fact>
     Public Sub S19LoaderReadsS1S2S3RecordsSkipsS0S5AndRejectsChecksumErrors()
         WithPanel(Sub(app, f)
                       Load(app, 2, "s123.s19", {"S00400007883", "S1051000A1A2A7", "S208012000B1B2B3B40C", "S5030001FB", "S30700123000C1C233", "S70500000000FA"})

@@ -2,7 +2,7 @@
 ' replies (UDS_Network_Layer.vb, UDS_Process_Layer.vb Read_Message, Form1.8/10/13, Module_EE_Data.vb, Flash*.vb).
 '
 ' Start:  mono ECU.exe [REQUEST_ID [REPLY_ID [MORE_REQUEST_IDS...]]] [--access=SID] [--busy-writes=N] [--pending=MS]
-'         [--running=N]
+'         [--running=N] [--block-length=HEX] [--fail-block=N] [--drop-did=HEX]
 '         IDs in hex; defaults 7E0 (physical requests), 7E8 (replies), 7DF (functional requests, the
 '         %TesterTxIDAlt broadcast ID; used when no more IDs are given). An ID above 7FF is an extended frame.
 '         --access names the SID of the supplier access-code request (%CmdStrSupplierAccessCode, e.g.
@@ -10,6 +10,9 @@
 '         --busy-writes=N answers the first N EEPROM writes (BC) with 7F BC 21 (busy) and leaves the store as it is.
 '         --pending sets how long (decimal ms, default 300) the erase routine takes after its 7F 31 78.
 '         --running makes 31 03 answer 03 (still running) N times after each routine start before 02 (completed).
+'         --block-length sets the maximum block length that 74 reports (default 402), in as few bytes as hold it, at
+'         least two. --fail-block=N answers the Nth 36 block since the start with 7F 36 72 (programming failure).
+'         --drop-did leaves that DID out of the store: 22 answers it with 7F 22 31 until a 2E writes it.
 ' It joins the virtual bus of the canlibCLSNET stand-in (channel 0, CANLIB_STUB_PORT) and runs until killed,
 ' printing one line per request and reply.
 '
@@ -36,7 +39,7 @@ Module Program
 
     Private Const WaitMs As Integer = 1000          ' N_Bs / N_Cr: wait for a flow control or a consecutive frame
     Private pendingMs As Integer = 300              ' how long the erase routine takes after its 7F 31 78
-    Private Const MaxBlockLength As Integer = &H402  ' reported by 74: 36 + counter + 400h data bytes
+    Private MaxBlockLength As Integer = &H402        ' reported by 74: 36 + counter + 400h data bytes
     Private Const DtcAvailabilityMask As Byte = &HFF
 
     Private handle As Integer
@@ -45,6 +48,9 @@ Module Program
     Private accessSid As Integer = &HBB
     Private busyWrites As Integer
     Private runningAnswers As Integer                ' --running: 31 03 answers 03 this many times after a start
+    Private failBlock As Integer                     ' --fail-block: this 36 block since the start gets 7F 36 72
+    Private blocks As Integer                        ' 36 blocks received since the start
+    Private dropDid As Integer = -1                  ' --drop-did: left out of the store
 
     Private ReadOnly dids As New Dictionary(Of Integer, Byte())
     Private ReadOnly dtcCodes As New List(Of Integer)
@@ -76,18 +82,25 @@ Module Program
                     pendingMs = Integer.Parse(a.Substring(10))
                 ElseIf a.StartsWith("--running=") Then
                     runningAnswers = Integer.Parse(a.Substring(10))
+                ElseIf a.StartsWith("--block-length=") Then
+                    MaxBlockLength = Convert.ToInt32(a.Substring(15), 16)
+                ElseIf a.StartsWith("--fail-block=") Then
+                    failBlock = Integer.Parse(a.Substring(13))
+                ElseIf a.StartsWith("--drop-did=") Then
+                    dropDid = Convert.ToInt32(a.Substring(11), 16)
                 Else
                     ids.Add(Convert.ToInt32(a, 16))
                 End If
             Next
         Catch ex As FormatException
-            Console.WriteLine("usage: ECU.exe [REQUEST_ID [REPLY_ID [MORE_REQUEST_IDS...]]] [--access=SID] [--busy-writes=N] [--pending=MS] [--running=N]  (IDs, SID hex)")
+            Console.WriteLine("usage: ECU.exe [REQUEST_ID [REPLY_ID [MORE_REQUEST_IDS...]]] [--access=SID] [--busy-writes=N] [--pending=MS] [--running=N] [--block-length=HEX] [--fail-block=N] [--drop-did=HEX]  (IDs, SID hex)")
             Return 2
         End Try
         requestIds.Add(If(ids.Count > 0, ids(0), &H7E0))
         If ids.Count > 1 Then replyId = ids(1)
         If ids.Count > 2 Then requestIds.AddRange(ids.GetRange(2, ids.Count - 2)) Else requestIds.Add(&H7DF)
         FillStore()
+        dids.Remove(dropDid)
 
         Canlib.canInitializeLibrary()
         handle = Canlib.canOpenChannel(0, 0)
@@ -340,7 +353,7 @@ Module Program
     End Function
 
     ''' <summary>
-    ''' 34 dfi alfid address size: 74 20 + MaxBlockLength. 36 counter data: stores the data at the running address,
+    ''' 34 dfi alfid address size: 74 n0 + MaxBlockLength in n bytes. 36 counter data: stores the data at the running address,
     ''' counter from 1 and wrapping FF -> 00. 37: 77 + 8-bit sum of the data transferred.
     ''' </summary>
     Private Function Download(req As Byte()) As Byte()
@@ -358,7 +371,12 @@ Module Program
             dlCount = 0
             dlSeq = 1
             dlSum = 0
-            Return {&H74, &H20, CByte(MaxBlockLength >> 8), CByte(MaxBlockLength And &HFF)}
+            Dim n As Integer = If(MaxBlockLength > &HFFFFFF, 4, If(MaxBlockLength > &HFFFF, 3, 2))
+            Dim reply As New List(Of Byte) From {&H74, CByte(n << 4)}
+            For i As Integer = n - 1 To 0 Step -1
+                reply.Add(CByte((MaxBlockLength >> (8 * i)) And &HFF))
+            Next
+            Return reply.ToArray()
         End If
         If Not downloading Then Return Nak(sid, &H24)
         If sid = &H37 Then
@@ -367,6 +385,8 @@ Module Program
             Return {&H77, CByte(dlSum)}
         End If
         If req.Length < 2 OrElse req.Length > MaxBlockLength Then Return Nak(sid, &H13)
+        blocks += 1
+        If blocks = failBlock Then Return Nak(sid, &H72)
         If req(1) <> dlSeq Then
             Log("   block counter " & req(1).ToString("X2") & ", expected " & dlSeq.ToString("X2"))
             Return Nak(sid, &H24)
