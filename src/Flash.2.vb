@@ -34,13 +34,12 @@ Partial Module Flash
 
         s = GetTimeString()
 
-        ' The watchdog is checked before the dispatch, so a step stuck waiting is aborted here,
-        ' which also ends an automatic run. State 0 is left alone because case 0 keeps pushing
-        ' the deadline forward.
+        ' The watchdog is checked before the dispatch, so a step stuck waiting is reset here.
+        ' State 0 is left alone because case 0 keeps pushing the deadline forward.
         If GetTickCount() > Flash_lWatchDogOp Then
             If Flash_bBootLoadOpCmd <> 0 Then
                 Form1.RichTextBox_Result.AppendText(vbNewLine & "Warning: Flash Communication Timeout! Operation aborted!" & vbNewLine) ' output to data window
-                Flash_vAbort1BtnOperation("... 超时 Time Out !")
+                Flash_vDownloadInit()
             End If
         End If
 

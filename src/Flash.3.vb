@@ -548,7 +548,11 @@ Partial Module Flash
                 Form1.UDS_vSendCmdByDirectString(Flash_sTxCmdDescription, sInfo)
 
             Case 1
-                If Flash_sECUReplyStr.Length > 7 Then
+                ' A refusal or no reply at all fails the read; neither holds a date to parse.
+                If Mid(Flash_sECUReplyStr, 1, 3) = "Nak" Or Flash_sECUReplyStr = "Time Out" Then
+                    Form1.DisplayStr("Warning: Request service '" & Flash_sTxCmdDescription & "' fail 不成功!")
+                    Flash_vAbort1BtnOperation("...Request Fail 不成功!")
+                ElseIf Flash_sECUReplyStr.Length > 7 Then
                     ' Get program completed date 
                     sData = Trim(Mid(Flash_sECUReplyStr, 10, Len(Flash_sECUReplyStr) - 10))
                     sTemp = Mid(sData, 1, 2)

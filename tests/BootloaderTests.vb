@@ -425,7 +425,7 @@ Public Class BootloaderTests
     End Sub
 
     <Fact>
-    Public Sub AutoFlashingStopsOnARefusedBlockAndOnAStepThatTimesOut()
+    Public Sub AutoFlashingStopsOnARefusedBlockAndOnAFailedOemDateRead()
         Using b As New Bench("--fail-block=2")
             RunSequence(b.App, "DataTab0=" & Form2.CmdDownLoadDataNoCRCCheck, "EndingTab=" & Form2.CmdECUColdReset)
             Dim xfer = WaitXfer(b.App, "Operation Aborted")
@@ -434,13 +434,20 @@ Public Class BootloaderTests
             Assert.DoesNotContain("End of Auto Flashing", xfer)
             Assert.DoesNotContain("RX 7E0: 11 01", b.Ecu.Output)
         End Using
-        ' The OEM date read waits for its DID (7F 22 31 is no answer to it) until the 5.5 s watchdog.
+        ' The OEM date read refused (7F 22 31), then not answered at all (the stand-in stopped).
         Using b As New Bench("--drop-did=F15A")
-            RunSequence(b.App, "EndingTab=" & Form2.CmdReadOEMProgramDateCode, "EndingTab=" & Form2.CmdECUColdReset)
+            Dim cmds = {"EndingTab=" & Form2.CmdReadOEMProgramDateCode, "EndingTab=" & Form2.CmdECUColdReset}
+            RunSequence(b.App, cmds)
             Dim xfer = WaitXfer(b.App, "Operation Aborted")
             Assert.Contains("TX 7E8: 7F 22 31", b.Ecu.Output)
+            Assert.Contains("...Request Fail 不成功!", xfer)
             Assert.DoesNotContain("End of Auto Flashing", xfer)
             Assert.DoesNotContain("RX 7E0: 11 01", b.Ecu.Output)
+            b.Ecu.Dispose()
+            RunSequence(b.App, cmds)
+            xfer = WaitXfer(b.App, "Operation Aborted")
+            Assert.Contains("...Request Fail 不成功!", xfer)
+            Assert.DoesNotContain("End of Auto Flashing", xfer)
         End Using
     End Sub
 
