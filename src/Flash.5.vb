@@ -439,6 +439,8 @@ Partial Module Flash
                         bResult = OpErrGeneral
                     End If
                     Form1.DisplayStr(Space(7) & "- " & TempStr2 & vbCrLf)
+                ElseIf UCase(Flash_sECUReplyStr) = "TIME OUT" Then   '*** ECU reply timed out: No Reply
+                    bResult = OpErrTimeout
                 Else
                     bResult = 1         ' Default return a pending
                 End If

@@ -408,6 +408,10 @@ Public Class BootloaderTests
             Steps(b.App, "btnFlashDownloadDataXfer")
             Assert.Contains("TX 7E8: 7F 36 24", b.Ecu.Output)
             Assert.Equal(2, Count(WaitXfer(b.App, "Request Fail"), "...Request Fail 不成功!"))
+            ' An exit the ECU no longer answers (the stand-in stopped) fails at once too.
+            b.Ecu.Dispose()
+            Steps(b.App, "btnFlashDownloadXferExit")
+            Assert.Equal(3, Count(WaitXfer(b.App, "Request Fail"), "...Request Fail 不成功!"))
             Assert.DoesNotContain("Warning: Flash Communication Timeout!", b.App.Log())
         End Using
     End Sub
