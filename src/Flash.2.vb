@@ -604,7 +604,7 @@ Partial Module Flash
 
         SecTime = Trim(Str(WaitTime))
         If WaitTime < 1000 Then
-            StrPrint = "0." & SecTime & " sec"
+            StrPrint = "0." & Right("00" & SecTime, 3) & " sec"
         Else
             i = Len(SecTime)
             ' For example, 2500 gives "2" & "." & "500", which reads "2.500 sec".

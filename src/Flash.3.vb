@@ -317,7 +317,7 @@ Partial Module Flash
                     If Mid(Flash_sECUReplyStr, 1, 6) = "Ack >>" And _
                         Mid(sData, 1, 14) = sHeadResult Then
                         sMsg = Mid(sData, 16, 2)
-                        ' 01 = OK (33), 02 = Busy, 03 = Fail
+                        ' 02 = Completed, 03 = In Progress (asked again); the stop reply then gives the result
                         If sMsg = "03" Then
                             Flash_bOpSubCmdSeq = 2
                         Else
@@ -475,7 +475,7 @@ Partial Module Flash
                     If Mid(Flash_sECUReplyStr, 1, 6) = "Ack >>" And _
                         Mid(sData, 1, 14) = sHeadResult Then
                         sMsg = Mid(sData, 16, 2)
-                        ' 01 = OK (33), 02 = Busy, 03 = Fail
+                        ' 02 = Completed, 03 = In Progress (asked again); the stop reply then gives the result
                         If sMsg = "03" Then
                             Flash_bOpSubCmdSeq = 2
                         Else
@@ -548,7 +548,11 @@ Partial Module Flash
                 Form1.UDS_vSendCmdByDirectString(Flash_sTxCmdDescription, sInfo)
 
             Case 1
-                If Flash_sECUReplyStr.Length > 7 Then
+                ' A refusal or no reply at all fails the read; neither holds a date to parse.
+                If Mid(Flash_sECUReplyStr, 1, 3) = "Nak" Or Flash_sECUReplyStr = "Time Out" Then
+                    Form1.DisplayStr("Warning: Request service '" & Flash_sTxCmdDescription & "' fail 不成功!")
+                    Flash_vAbort1BtnOperation("...Request Fail 不成功!")
+                ElseIf Flash_sECUReplyStr.Length > 7 Then
                     ' Get program completed date 
                     sData = Trim(Mid(Flash_sECUReplyStr, 10, Len(Flash_sECUReplyStr) - 10))
                     sTemp = Mid(sData, 1, 2)
