@@ -714,7 +714,7 @@ Partial Public Class Form1
         ' The RX ID text is read as hex, e.g. 7E8 becomes 2024; text that is not hex reads no
         ' frame.
         If UInt32.TryParse(Trim(TB_TesterRxID.Text), Globalization.NumberStyles.HexNumber, Nothing, iRxID) AndAlso (ScanMsg(CInt(iRxID))) Then
-            tmpCanMsg = RetriveMessage()
+            tmpCanMsg = RetrieveMessage()
             ' Received bytes are printed in decimal, unlike the hex frame view.
             RichTextBox_Result.AppendText(tmpCanMsg.data(0).ToString + "," + tmpCanMsg.data(1).ToString + "," + tmpCanMsg.data(2).ToString + "," + tmpCanMsg.data(3).ToString + "," + tmpCanMsg.data(4).ToString + "," + tmpCanMsg.data(5).ToString + "," + tmpCanMsg.data(6).ToString + "," + tmpCanMsg.data(7).ToString + vbCrLf)
         End If

@@ -191,7 +191,7 @@ Module Functions
         End If
 
     End Function
-    Public Function RetriveMessage() As can_msg
+    Public Function RetrieveMessage() As can_msg
         ' A fresh array is used here, so a message returned earlier does not change when this is
         ' called again.
         incoming_msg.Redim_Data()

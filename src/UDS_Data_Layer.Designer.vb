@@ -19,7 +19,7 @@ Partial Public Class UDS_Data_Layer
         Dim service As String
         Dim bLineIdx As Integer
         Dim CurLine As String
-        Dim uData As UDS_Data_Layer.Diagnostice_Service_Data
+        Dim uData As UDS_Data_Layer.Diagnostic_Service_Data
         Dim tmp As String
         Dim sData As String
         Dim intValue As Integer
@@ -143,7 +143,7 @@ Partial Public Class UDS_Data_Layer
 
                     Case "%Service"
                         service = CurLine.Split("=")(1)
-                        uData = New Diagnostice_Service_Data
+                        uData = New Diagnostic_Service_Data
                         opts = New ArrayList
                         uData.DSD_Name = service
                         CurLine = File.ReadLine
@@ -231,7 +231,7 @@ Partial Public Class UDS_Data_Layer
                         Loop
 
                     Case "%NAK"
-                        Dim nakData As New Diagnostice_Service_Data
+                        Dim nakData As New Diagnostic_Service_Data
                         Dim opt As New Diagnostic_Options_Data
                         Dim parameter() As String
                         Dim nakOpts As New ArrayList

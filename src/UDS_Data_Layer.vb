@@ -101,7 +101,7 @@ Public Class UDS_Data_Layer
     ''' DSD_Message and DSD_Descriptor stay Nothing. Services get empty arrays instead when those
     ''' lines are missing.
     ''' </summary>
-    Protected Structure Diagnostice_Service_Data
+    Protected Structure Diagnostic_Service_Data
         Public Property DSD_Name() As String
             Get
                 Return Service_Name
