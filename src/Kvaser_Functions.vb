@@ -304,7 +304,7 @@ Module Kvaser_Functions
     ''' digits of the part number, serial number and per-card channel number.
     ''' </summary>
     Function Hardware_Type() As String()
-        Dim [type], mnn As Integer
+        Dim [type], channel_count As Integer
         Dim count As Integer = 0
         Dim temp As Object = 0
         Dim hw_name As String
@@ -313,29 +313,29 @@ Module Kvaser_Functions
 
         Canlib.canInitializeLibrary()
 
-        Canlib.canGetNumberOfChannels(mnn)
-        ' The array holds mnn - 2 entries, so the last two channels reported are never listed.
-        ' With mnn = 6, channels 0 to 3 are returned.
-        Dim channel_list(mnn - 3) As String
+        Canlib.canGetNumberOfChannels(channel_count)
+        ' The array holds channel_count - 2 entries, so the last two channels reported are never listed.
+        ' With channel_count = 6, channels 0 to 3 are returned.
+        Dim channel_list(channel_count - 3) As String
 
-        For i As Integer = 0 To mnn - 3
+        For i As Integer = 0 To channel_count - 3
 
-            Dim old_kvhandle As Object = 0
+            Dim old_card_data As Object = 0
             Dim old_card As Integer = 0
-            Dim kvhandle As Object = 0
+            Dim card_data As Object = 0
             Dim card As Integer = 0
             Dim channel_str As String = ""
             ' First the type
             can_status = Canlib.canGetChannelData(i, canlibCLSNET.Canlib.canCHANNELDATA_CARD_TYPE, temp)
             [type] = temp
 
-            can_status = Canlib.canGetChannelData(i, canlibCLSNET.Canlib.canCHANNELDATA_CARD_NUMBER, kvhandle)
+            can_status = Canlib.canGetChannelData(i, canlibCLSNET.Canlib.canCHANNELDATA_CARD_NUMBER, card_data)
             ' The previous channel's card number restarts the numbering on each new card. For i =
             ' 0 this queries channel -1, but count is 0 on the first pass either way, so the first
             ' entry is always (Ch1).
-            can_status = Canlib.canGetChannelData(i - 1, canlibCLSNET.Canlib.canCHANNELDATA_CARD_NUMBER, old_kvhandle)
-            old_card = CInt(old_kvhandle)
-            card = CInt(kvhandle)
+            can_status = Canlib.canGetChannelData(i - 1, canlibCLSNET.Canlib.canCHANNELDATA_CARD_NUMBER, old_card_data)
+            old_card = CInt(old_card_data)
+            card = CInt(card_data)
             If old_card <> card Then
                 count = 0
             End If

@@ -23,7 +23,7 @@ Partial Public Class UDS_Data_Layer
         Dim tmp As String
         Dim sData As String
         Dim intValue As Integer
-        Dim Flag As Boolean
+        Dim boShowBootloader As Boolean
         Dim iTmp As Integer
         Dim Iw As Integer
         Dim Ib As Integer
@@ -31,7 +31,7 @@ Partial Public Class UDS_Data_Layer
         Dim File As New StreamReader(File_Name)
         Dim opts As ArrayList
 
-        Flag = False
+        boShowBootloader = False
         CurLine = File.ReadLine
         bLineIdx = 1
         iSyntaxErrNo = 0
@@ -80,7 +80,7 @@ Partial Public Class UDS_Data_Layer
                     Case "%Status"
                         Dim state As New DTC_Status_Byte
                         Dim strArray() As String
-                        Dim tmpStr As Double
+                        Dim statusValue As Double
 
                         strArray = CurLine.Substring(8).Split(",")
 
@@ -88,8 +88,8 @@ Partial Public Class UDS_Data_Layer
                         state.DTCSB_Status_Byte = Convert.ToByte(strArray(1).Trim, 16)
                         state.DTCSB_Check_Byte = Convert.ToByte(strArray(2).Trim, 16)
                         UDS_DTC_Status_Byte.Add(state)
-                        tmpStr = Val("&H" & strArray(1))
-                        Select Case tmpStr
+                        statusValue = Val("&H" & strArray(1))
+                        Select Case statusValue
                             Case &H0
                                 Form1.UDS_abDTCStatus(0) = strArray(0)
                             Case &H1
@@ -613,7 +613,7 @@ Partial Public Class UDS_Data_Layer
                     Case "%ShowBootloaderPanel"
                         tmp = UCase(CurLine.Split("=")(1).Trim)
                         If (tmp = "TRUE") Or (tmp = "YES") Then
-                            Flag = True
+                            boShowBootloader = True
                         Else
                             GoTo UDSDataFile_End
                         End If
@@ -665,7 +665,7 @@ UDSDataFile_End:
         End If
         Form1.comboSeedType.SelectedIndex = 0
         File.Close()
-        If Flag Then
+        If boShowBootloader Then
             Form1.ShowBootloaderPanel()
         End If
     End Sub

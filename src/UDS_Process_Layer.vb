@@ -156,7 +156,7 @@ Public Class UDS_Process_Layer
     ''' request just sent. Returns display text, or "Time Out" when nothing is received.
     ''' </summary>
     Function Read_Message(ByRef receive_msg() As Byte, ByVal TxDL As Integer) As String
-        Dim aba As Byte
+        Dim status_mask As Byte
         Dim str_receive_msg As String = ""
         Dim num_DTC As Integer = 0
         Dim dtc As String = ""
@@ -255,7 +255,7 @@ Public Class UDS_Process_Layer
                         form1.RichTextBox_Result.AppendText(str_receive_msg)
                         Application.DoEvents()
                         str_receive_msg = ""
-                        aba = receive_msg(3) 'this is the Status Mask
+                        status_mask = receive_msg(3) 'this is the Status Mask
                         For li = 1 To num_DTC
                             Dim b As Boolean = False
                             Dim pFirstByteR As String = "0" + Hex(receive_msg(li * 4))
@@ -277,16 +277,16 @@ Public Class UDS_Process_Layer
                                             data_layer.Get_DTC_Data.Item(tmp_index).DTCD_Name
 
                                     str_receive_msg = str_receive_msg + extra_txt & vbCrLf
-                                    ' Only status bits enabled in aba, the reply's mask, are
+                                    ' Only status bits enabled in status_mask, the reply's mask, are
                                     ' listed.
-                                    str_receive_msg = str_receive_msg + "   " + Check_DTC_Status(Convert.ToByte(lFourthByteR, 16), aba) & vbCrLf
+                                    str_receive_msg = str_receive_msg + "   " + Check_DTC_Status(Convert.ToByte(lFourthByteR, 16), status_mask) & vbCrLf
                                     b = True
                                 End If
                             Next
                             If Not b Then
                                 extra_txt = "=> " & dtc & "-" & lFourthByteR & " Un-defined DTC "
                                 str_receive_msg = str_receive_msg + extra_txt & vbCrLf
-                                str_receive_msg = str_receive_msg + "   " + Check_DTC_Status(Convert.ToByte(lFourthByteR, 16), aba) & vbCrLf
+                                str_receive_msg = str_receive_msg + "   " + Check_DTC_Status(Convert.ToByte(lFourthByteR, 16), status_mask) & vbCrLf
                             End If
                         Next
                     End If
@@ -406,7 +406,7 @@ Public Class UDS_Process_Layer
     ''' or non-numeric text (Val gives 0) skips that definition silently.
     ''' </summary>
     Private Function UDS_sExtractFormula(ByRef receive_msg() As Byte, ByVal bStrtPos As Integer, ByVal sF As String) As String
-        Dim linst As Boolean
+        Dim lValid As Boolean
         Dim sTmp As String
         Dim lOpCodeIndx As Integer
         Dim lOpCodeIndxR As Integer
@@ -414,7 +414,7 @@ Public Class UDS_Process_Layer
         Dim lOpCodeIndxB As Integer
         Dim lLst1 As Integer = 0
         Dim lLst2 As Integer = 0
-        Dim lAddr As UInt32 = 0
+        Dim lRawValue As UInt32 = 0
         Dim lNumOfByte As Integer = 0
         Dim lEqPos As Integer
         Dim lBitCnt As Integer
@@ -424,7 +424,7 @@ Public Class UDS_Process_Layer
         Dim lTmpStr3 As String
         Dim lTmpExtract As String
         Dim lTmpFormula As String = ""
-        Dim lDouble As Decimal = 1
+        Dim lResult As Decimal = 1
         Dim lLoopIndx As Integer = 0
         Dim lvar() As String
         Dim lTerm() As String
@@ -433,7 +433,7 @@ Public Class UDS_Process_Layer
         Dim lTmpExtractAndConvert As String
         Dim lTmpVarName As String
         Dim lTmpVarStr2 As String
-        linst = False
+        lValid = False
         ' Keeps only the trailing tagged segments plus one segment before them. The scan below
         ' starts at the first ':', so that leading segment is never decoded.
         sF = UDS_sExtractRawFormulaStr(sF)
@@ -477,29 +477,29 @@ Public Class UDS_Process_Layer
                     Return ""
                 End If
                 lOpCodeIndx = InStr(lTmpExtract, ";")
-                linst = True
+                lValid = True
                 If lvar(0) = "" Or lvar(1) = "" Or lvar(2) = "" Then
-                    linst = False
+                    lValid = False
                 End If
-                If linst Then
+                If lValid Then
                     lLst1 = Val(lvar(0))
                     lNumOfByte = Val(lvar(1))
-                    linst = True
+                    lValid = True
                     If lLst1 = 0 Or lNumOfByte = 0 Or lNumOfByte > 4 Then
-                        linst = False
+                        lValid = False
                     End If
-                    If linst Then
+                    If lValid Then
                         lTmpExtract = ""
-                        lAddr = 0
+                        lRawValue = 0
 
                         For lLst2 = (bStrtPos + lLst1) To (bStrtPos + lLst1 + lNumOfByte - 1)
                             'get hex byte from buffer & convert byte to hex string
                             lTmpStr2 = "00" + Trim(Hex(receive_msg(lLst2)))
                             lTmpStr2 = Microsoft.VisualBasic.Right(lTmpStr2, 2)
                             lTmpExtract = lTmpExtract & lTmpStr2 'convert to hex string
-                            ' Bytes are combined big-endian. Example: 2 bytes 01 2C give lAddr =
+                            ' Bytes are combined big-endian. Example: 2 bytes 01 2C give lRawValue =
                             ' 0x012C = 300.
-                            lAddr = (lAddr * &H100&) + receive_msg(lLst2)
+                            lRawValue = (lRawValue * &H100&) + receive_msg(lLst2)
                         Next lLst2
                         lvar(2) = Trim(lvar(2))
                         lTmpStr2 = lvar(2).Replace(" ", "")
@@ -510,7 +510,7 @@ Public Class UDS_Process_Layer
                                 lTmpStr2 = "** IEEE-754: Supports 32 bits only 仅支持32位 **"
                                 lTmpExtractAndConvert = vbCrLf & Space(7) & lTmpVarStr2 & " = " & lTmpStr2
                             Else
-                                lTmpStr2 = DoIEEE754(lAddr, 4 * 8)
+                                lTmpStr2 = DoIEEE754(lRawValue, 4 * 8)
                                 lTmpExtractAndConvert = vbCrLf & Space(7) & lTmpVarStr2 & " = " & lTmpStr2 & " " & lvar(3)
                             End If
                             lTmpFormula = lTmpFormula & lTmpExtractAndConvert
@@ -518,14 +518,14 @@ Public Class UDS_Process_Layer
                             ReDim lTerm(0 To 10)
                             ' The formula must start with D, which stands for the extracted value
                             ' (term 1 below). Example: "D*0.1" on 300 gives 30.0.
-                            linst = True
+                            lValid = True
                             'check if first char of formula is D
                             If Mid(lvar(2), 1, 1) <> "D" Then
-                                linst = False
+                                lValid = False
                             End If
-                            If linst Then
+                            If lValid Then
                                 lTerm.Initialize()
-                                lTmpExtract = Str(lAddr)
+                                lTmpExtract = Str(lRawValue)
 
                                 lLoopIndx = 1
                                 ' Operands are split at * / + -, so a '-' is always read as an
@@ -551,23 +551,23 @@ Public Class UDS_Process_Layer
                                     lTerm(lLoopIndx) = lTmpExtract
                                 End If
                                 lTerm(0) = lLoopIndx
-                                lDouble = CDec(lTerm(1))
+                                lResult = CDec(lTerm(1))
                                 ' Terms are applied strictly left to right with no precedence.
                                 ' Example: "D+40*2" on 10 gives (10 + 40) * 2 = 100, not 90. Each
                                 ' step is computed in Double before going back to Decimal.
                                 For lOpCodeIndx = 2 To CInt(lTerm(0))
                                     Select Case lTerm(lOpCodeIndx)
                                         Case "/"
-                                            lDouble = Convert.ToDecimal((Convert.ToDouble(lDouble / Val(lTerm(lOpCodeIndx + 1)))))
+                                            lResult = Convert.ToDecimal((Convert.ToDouble(lResult / Val(lTerm(lOpCodeIndx + 1)))))
                                         Case "*"
-                                            lDouble = Convert.ToDecimal(Convert.ToDouble(lDouble * Val(lTerm(lOpCodeIndx + 1))))
+                                            lResult = Convert.ToDecimal(Convert.ToDouble(lResult * Val(lTerm(lOpCodeIndx + 1))))
                                         Case "+"
-                                            lDouble = Convert.ToDecimal(Convert.ToDouble(lDouble + Val(lTerm(lOpCodeIndx + 1))))
+                                            lResult = Convert.ToDecimal(Convert.ToDouble(lResult + Val(lTerm(lOpCodeIndx + 1))))
                                         Case "-"
-                                            lDouble = Convert.ToDecimal(Convert.ToDouble(lDouble - Val(lTerm(lOpCodeIndx + 1))))
+                                            lResult = Convert.ToDecimal(Convert.ToDouble(lResult - Val(lTerm(lOpCodeIndx + 1))))
                                     End Select
                                 Next lOpCodeIndx
-                                lTmpStr2 = Trim(lDouble.ToString)
+                                lTmpStr2 = Trim(lResult.ToString)
                                 ' A '.' anywhere in the formula makes a whole result print with
                                 ' ".0". Example: 30 becomes "30.0".
                                 If InStr(lvar(2), ".") <> 0 And InStr(lTmpStr2, ".") = 0 Then
@@ -590,27 +590,27 @@ Public Class UDS_Process_Layer
                     Return ""
                 End If
                 lOpCodeIndx = InStr(lTmpExtract, ";")
-                linst = True
+                lValid = True
                 If lvar(0) = "" Or lvar(1) = "" Or lvar(2) = "" Then
-                    linst = False
+                    lValid = False
                 End If
-                If linst Then
+                If lValid Then
                     lLst1 = Val(lvar(0))
                     lNumOfByte = Val(lvar(1))
-                    linst = True
+                    lValid = True
                     If lLst1 = 0 Or lNumOfByte = 0 Or lNumOfByte > 4 Then
-                        linst = False
+                        lValid = False
                     End If
-                    If linst Then
+                    If lValid Then
                         lTmpExtract = ""
-                        lAddr = 0
+                        lRawValue = 0
 
                         For lLst2 = (bStrtPos + lLst1) To (bStrtPos + lLst1 + lNumOfByte - 1)
                             'get hex byte from buffer & convert byte to hex string
                             lTmpStr2 = "00" + Trim(Hex(receive_msg(lLst2)))
                             lTmpStr2 = Microsoft.VisualBasic.Right(lTmpStr2, 2)
                             lTmpExtract = lTmpExtract & lTmpStr2 'convert to hex string
-                            lAddr = (lAddr * &H100&) + receive_msg(lLst2)
+                            lRawValue = (lRawValue * &H100&) + receive_msg(lLst2)
                         Next lLst2
                         'found the Variable that equals to extracted value.
                         lTmpExtract = lvar(2)  '  {0=disable|1=enable}
@@ -621,7 +621,7 @@ Public Class UDS_Process_Layer
                         lLst1 = UBound(lvar)
                         ' Values are matched as decimal text, so keys must be written in decimal.
                         ' Example: "{0=disable|1=enable}" with value 1 prints "enable".
-                        lTmpExtract = Trim(Str(lAddr))
+                        lTmpExtract = Trim(Str(lRawValue))
                         For lLst2 = 0 To lLst1
                             lTmpStr2 = lvar(lLst2)
 
@@ -656,27 +656,27 @@ Public Class UDS_Process_Layer
                     Return ""
                 End If
                 lOpCodeIndx = InStr(lTmpExtract, ";")
-                linst = True
+                lValid = True
                 If lvar(0) = "" Or lvar(1) = "" Or lvar(2) = "" Then
-                    linst = False
+                    lValid = False
                 End If
-                If linst Then
+                If lValid Then
                     lLst1 = Val(lvar(0))
                     lNumOfByte = Val(lvar(1))
-                    linst = True
+                    lValid = True
                     If lLst1 = 0 Or lNumOfByte = 0 Or lNumOfByte > 4 Then
-                        linst = False
+                        lValid = False
                     End If
-                    If linst Then
+                    If lValid Then
                         lTmpExtract = ""
-                        lAddr = 0
+                        lRawValue = 0
 
                         For lLst2 = (bStrtPos + lLst1) To (bStrtPos + lLst1 + lNumOfByte - 1)
                             'get hex byte from buffer & convert byte to hex string
                             lTmpStr2 = "00" + Trim(Hex(receive_msg(lLst2)))
                             lTmpStr2 = Microsoft.VisualBasic.Right(lTmpStr2, 2)
                             lTmpExtract = lTmpExtract & lTmpStr2 'convert to hex string
-                            lAddr = (lAddr * &H100&) + receive_msg(lLst2)
+                            lRawValue = (lRawValue * &H100&) + receive_msg(lLst2)
                         Next lLst2
                         lTmpExtract = lvar(2)
                         lTmpExtract = lTmpExtract.Replace("{", "")
@@ -698,7 +698,7 @@ Public Class UDS_Process_Layer
                                 lBitMask = Convert.ToInt32(lBitDef(0))
                                 lBitMask = 1 << lBitMask
                                 lTmpExtract = lTmpExtract & vbCrLf & Space(7) & " - bit" & Str(Convert.ToInt32(lBitDef(0))) & ": " & Trim(lBitDef(1))
-                                If (lAddr And lBitMask) <> 0 Then
+                                If (lRawValue And lBitMask) <> 0 Then
                                     lTmpExtract = lTmpExtract & " = 1"
                                 Else
                                     lTmpExtract = lTmpExtract & " = 0"
