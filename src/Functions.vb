@@ -76,13 +76,13 @@ Module Functions
             ' These are CANlib's negative predefined bit-rate codes. With them, the remaining
             ' timing arguments are passed as 0.
             If bRate.Equals(Convert.ToUInt32(100000)) Then
-                bitrateValue = -5
+                bitrateValue = Canlib.canBITRATE_100K
             End If
             If bRate.Equals(Convert.ToUInt32(1000000)) Then
-                bitrateValue = -1
+                bitrateValue = Canlib.canBITRATE_1M
             End If
             If bRate.Equals(Convert.ToUInt32(500000)) Then
-                bitrateValue = -2
+                bitrateValue = Canlib.canBITRATE_500K
             End If
             ' The bus parameters must be set before canBusOn takes the channel onto the bus.
             status = Canlib.canSetBusParams(hnd0, bitrateValue, 0, 0, 0, 0, 0)
@@ -217,9 +217,9 @@ Module Functions
         ' IDs up to 0x7FF fit in 11 bits and are sent as standard frames (flag 2). For example,
         ' 0x18DA10F1 is larger and goes out as extended (flag 4).
         If message.id <= &H7FFL Then
-            Flag = 2
+            Flag = Canlib.canMSG_STD
         Else
-            Flag = 4
+            Flag = Canlib.canMSG_EXT
         End If
 
 
