@@ -170,7 +170,6 @@ Module Kvaser_Functions
     Function ActivateCAN(ByVal hwChan As Integer, ByVal bRate As Integer, ByVal tseg1 As Integer, _
                          ByVal tseg2 As Integer, ByVal sjw As Integer, ByVal noOfSample As Integer) As Boolean
         Try
-            Dim sndcheck(7) As Byte
             ' The library must be initialised before any channel is opened.
             Canlib.canInitializeLibrary()
             hnd0 = Canlib.canOpenChannel(hwChan, 0)                                    ' Open channel, set parameters and go on bus

@@ -77,7 +77,7 @@ Public Class UDS_Process_Layer
             ' 20 + 1 + 3 = 24. That is one 8-byte first frame carrying 6 bytes plus two 8-byte
             ' consecutive frames carrying 7 each. The count minus one is the number of consecutive
             ' frames.
-            lNum_extra_Bytes_Flow_Ctrl = Convert.ToInt32(Math.Ceiling((CDbl(UDS_msg(0) + 1) / 7)))
+            lNum_extra_Bytes_Flow_Ctrl = Convert.ToInt32(Math.Ceiling((UDS_msg(0) + 1) / 7))
             lTotalDL = UDS_msg(0) + 1 + lNum_extra_Bytes_Flow_Ctrl
             boflowcontrol = True
             Form1.UDS_bTesterPresentTimer500ms = 0
@@ -558,13 +558,13 @@ Public Class UDS_Process_Layer
                                 For lOpCodeIndx = 2 To CInt(lTerm(0))
                                     Select Case lTerm(lOpCodeIndx)
                                         Case "/"
-                                            lResult = Convert.ToDecimal((Convert.ToDouble(lResult / Val(lTerm(lOpCodeIndx + 1)))))
+                                            lResult = Convert.ToDecimal(lResult / Val(lTerm(lOpCodeIndx + 1)))
                                         Case "*"
-                                            lResult = Convert.ToDecimal(Convert.ToDouble(lResult * Val(lTerm(lOpCodeIndx + 1))))
+                                            lResult = Convert.ToDecimal(lResult * Val(lTerm(lOpCodeIndx + 1)))
                                         Case "+"
-                                            lResult = Convert.ToDecimal(Convert.ToDouble(lResult + Val(lTerm(lOpCodeIndx + 1))))
+                                            lResult = Convert.ToDecimal(lResult + Val(lTerm(lOpCodeIndx + 1)))
                                         Case "-"
-                                            lResult = Convert.ToDecimal(Convert.ToDouble(lResult - Val(lTerm(lOpCodeIndx + 1))))
+                                            lResult = Convert.ToDecimal(lResult - Val(lTerm(lOpCodeIndx + 1)))
                                     End Select
                                 Next lOpCodeIndx
                                 lTmpStr2 = Trim(lResult.ToString)
