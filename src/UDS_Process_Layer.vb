@@ -239,7 +239,7 @@ Public Class UDS_Process_Layer
 
                         ' This branch writes straight to the result box and then returns an empty
                         ' string. DoEvents lets the box repaint first.
-                        form1.RichTextBox_Result.AppendText(str_receive_msg)
+                        Form1.RichTextBox_Result.AppendText(str_receive_msg)
                         Application.DoEvents()
                         str_receive_msg = ""
                     Else
@@ -252,7 +252,7 @@ Public Class UDS_Process_Layer
                         Form1.TxReplyStr = "Ack " + Form1.TxReplyStr
                         str_receive_msg = str_receive_msg + vbCrLf +
                                 Space(9) & "Number of DTC : " & Str(num_DTC) & vbCrLf
-                        form1.RichTextBox_Result.AppendText(str_receive_msg)
+                        Form1.RichTextBox_Result.AppendText(str_receive_msg)
                         Application.DoEvents()
                         str_receive_msg = ""
                         status_mask = receive_msg(3) 'this is the Status Mask
