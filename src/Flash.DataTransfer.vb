@@ -569,17 +569,17 @@ Partial Module Flash
     ''' The DID is padded or cut to four hex characters and split into two byte fields. For example,
     ''' "F190" gives ",F1,90" and "1" gives ",00,01".
     ''' </summary>
-    Public Function Flash_vExtracDID(ByVal DID As String) As String
+    Public Function Flash_sExtractDID(ByVal DID As String) As String
         '---------------------------------------------------
         Dim TempStr As String
         '---------------------------------------------------
         TempStr = "0000" & DID
         TempStr = Right(TempStr, 4)
         TempStr = "," & Mid(TempStr, 1, 2) & "," & Mid(TempStr, 3, 2)
-        Flash_vExtracDID = TempStr
+        Flash_sExtractDID = TempStr
     End Function
 
-    Public Sub Flash_vExtracCmdStr(ByVal CmdStr As String)
+    Public Sub Flash_vExtractCmdStr(ByVal CmdStr As String)
 
     End Sub
 

@@ -7,7 +7,7 @@ Partial Module Flash
     ''' <summary>
     ''' The number of timer ticks left in the reply window of cases 52 and 54.
     ''' </summary>
-    Dim TimerFrmaeDelayCounter As Integer
+    Dim TimerFrameDelayCounter As Integer
     Dim Flash_sTxCmdDescription As String
     Dim lAutoDownLoadWaitTime As Long
     Dim Flash_iDLCRC As Integer
@@ -66,7 +66,7 @@ Partial Module Flash
                 GetECUVerMsg()
 
             Case 4
-                ReadHardwarVerNum()
+                ReadHardwareVerNum()
 
             Case 5
                 ReadSoftwareVerNum()
@@ -502,7 +502,7 @@ Partial Module Flash
                 ' 50 gives Int(4)+1 = 5, and an Interval of 30 gives Int(6.67)+1 = 7. Case 52
                 ' counts down to 0 and gives up on the tick that finds 0, so the step waits one
                 ' tick more than the count.
-                TimerFrmaeDelayCounter = CInt(Int(200 / Form1.TimerDownloadOp.Interval) + 1)
+                TimerFrameDelayCounter = CInt(Int(200 / Form1.TimerDownloadOp.Interval) + 1)
                 Flash_bBootLoadOpCmd = 52
 
             Case 52 ' Any address & CRC frame ACK, or Data transfer block ACK: generic ECU ack parsing 
@@ -511,12 +511,12 @@ Partial Module Flash
                 ' from the previous command would otherwise be read as this command's answer.
                 If Flash_sECUReplyStr = Nothing Then ' ECU has not response yet
 
-                    If TimerFrmaeDelayCounter = 0 Then
+                    If TimerFrameDelayCounter = 0 Then
                         ' timeout, ECU have no response and also couter reaches zero
                         Flash_vDownloadInit()
                     Else
                         ' Wait
-                        TimerFrmaeDelayCounter = TimerFrmaeDelayCounter - 1
+                        TimerFrameDelayCounter = TimerFrameDelayCounter - 1
                     End If
 
                 ElseIf Flash_sECUReplyStr.Length > 5 Then
@@ -548,18 +548,18 @@ Partial Module Flash
                 End If
 
             Case 53 ' customize timing for each command
-                TimerFrmaeDelayCounter = CInt(Int(500 / Form1.TimerDownloadOp.Interval) + 1)
+                TimerFrameDelayCounter = CInt(Int(500 / Form1.TimerDownloadOp.Interval) + 1)
                 Flash_bBootLoadOpCmd = 54
 
             Case 54 ' Any address & CRC frame ACK, or Data transfer block ACK: generic ECU ack parsing 
                 If Flash_sECUReplyStr = Nothing Then ' ECU has not response yet
 
-                    If TimerFrmaeDelayCounter = 0 Then
+                    If TimerFrameDelayCounter = 0 Then
                         ' timeout, ECU have no response and also couter reaches zero
                         Flash_vDownloadInit()
                     Else
                         ' Wait
-                        TimerFrmaeDelayCounter = TimerFrmaeDelayCounter - 1
+                        TimerFrameDelayCounter = TimerFrameDelayCounter - 1
                     End If
 
                 ElseIf Flash_sECUReplyStr.Length > 5 Then

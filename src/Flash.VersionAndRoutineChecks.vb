@@ -47,7 +47,7 @@ Partial Module Flash
         mFA_sCmdStrReadHardwareVerNum,
         mFA_sCmdStrReadSoftwareVerNum,
         mFA_sCmdStrReadFlashProgDateOEM As String
-    Public mFA_sCmdStrUpdateFlashProgDateSupplier, mFA_sCmdStrUpdateFlashProgDateOEM, mFA_sCmdStrUpdateFlashProgDateOEMAlt, mFA_sCmdStrManualEnrtyFingerPrintOEM As String
+    Public mFA_sCmdStrUpdateFlashProgDateSupplier, mFA_sCmdStrUpdateFlashProgDateOEM, mFA_sCmdStrUpdateFlashProgDateOEMAlt, mFA_sCmdStrManualEntryFingerPrintOEM As String
     Public mFA_sProgTesterID As String
 
     Public mFA_sCmdStrGetAllDTC, mFA_sCmdStrGetCurrentDTC, mFA_sCmdStrGetDTCCount, mFA_sCmdStrClearAllDTC As String
@@ -112,7 +112,7 @@ Partial Module Flash
         End Select
     End Sub
 
-    Private Sub ReadHardwarVerNum()
+    Private Sub ReadHardwareVerNum()
         Dim iPayloadLen%
         Dim sMsg$
 

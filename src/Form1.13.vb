@@ -815,9 +815,9 @@ Partial Public Class Form1
         i = InStr(Q, "{", CompareMethod.Binary)
         j = InStr(Q, "}", CompareMethod.Binary)
         If i Then
-            E = Mid(Q, 1, i - 2) + "," + mFA_sCmdStrManualEnrtyFingerPrintOEM + Mid(Q, j + 1)
+            E = Mid(Q, 1, i - 2) + "," + mFA_sCmdStrManualEntryFingerPrintOEM + Mid(Q, j + 1)
         Else
-            E = mFA_sCmdStrManualEnrtyFingerPrintOEM
+            E = mFA_sCmdStrManualEntryFingerPrintOEM
         End If
 
         'copy the DID OEM over

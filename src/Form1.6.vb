@@ -358,42 +358,42 @@ Partial Public Class Form1
         TabControl1.TabPages(0).Text = "Data Tab 0"
         ' Tab index, data array and combo box must stay paired, for example tab 0 with
         ' Form1_abTab0Data and comboboxTab0.
-        Form1_vDisplayTabPagInit(0)
+        Form1_vDisplayTabPageInit(0)
         Form1_vTabDataReset(Form1_abTab0Data)
         Form1_vUpdateComboBoxTab(comboboxTab0, Form1_abTab0Data)
         Form1_abTabLoadAscFileName(0) = Nothing
 
         ' Tab 1
         TabControl1.TabPages(1).Text = "Data Tab 1"
-        Form1_vDisplayTabPagInit(1)
+        Form1_vDisplayTabPageInit(1)
         Form1_vTabDataReset(Form1_abTab1Data)
         Form1_vUpdateComboBoxTab(comboboxTab1, Form1_abTab1Data)
         Form1_abTabLoadAscFileName(1) = Nothing
 
         ' Tab 2
         TabControl1.TabPages(2).Text = "Data Tab 2"
-        Form1_vDisplayTabPagInit(2)
+        Form1_vDisplayTabPageInit(2)
         Form1_vTabDataReset(Form1_abTab2Data)
         Form1_vUpdateComboBoxTab(comboboxTab2, Form1_abTab2Data)
         Form1_abTabLoadAscFileName(2) = Nothing
 
         ' Tab 3
         TabControl1.TabPages(3).Text = "Data Tab 3"
-        Form1_vDisplayTabPagInit(3)
+        Form1_vDisplayTabPageInit(3)
         Form1_vTabDataReset(Form1_abTab3Data)
         Form1_vUpdateComboBoxTab(comboboxTab3, Form1_abTab3Data)
         Form1_abTabLoadAscFileName(3) = Nothing
 
         ' Tab 4
         TabControl1.TabPages(4).Text = "Data Tab 4"
-        Form1_vDisplayTabPagInit(4)
+        Form1_vDisplayTabPageInit(4)
         Form1_vTabDataReset(Form1_abTab4Data)
         Form1_vUpdateComboBoxTab(comboboxTab4, Form1_abTab4Data)
         Form1_abTabLoadAscFileName(4) = Nothing
 
         ' Tab 5
         TabControl1.TabPages(5).Text = "Data Tab 5"
-        Form1_vDisplayTabPagInit(5)
+        Form1_vDisplayTabPageInit(5)
         Form1_vTabDataReset(Form1_abTab5Data)
         Form1_vUpdateComboBoxTab(comboboxTab5, Form1_abTab5Data)
         Form1_abTabLoadAscFileName(5) = Nothing

@@ -317,7 +317,7 @@ Partial Public Class Form1
         mFA_sCmdStrUpdateFlashProgDateOEM = ""
         mFA_sCmdStrReadFlashProgDateOEM = ""
         mFA_sCmdStrUpdateFlashProgDateOEMAlt = ""
-        mFA_sCmdStrManualEnrtyFingerPrintOEM = ""
+        mFA_sCmdStrManualEntryFingerPrintOEM = ""
 
         ' UDS defaults: 0x19 0x0A reports supported DTCs, 0x19 0x02 with mask 0xFF reads DTCs by
         ' status, 0x19 0x01 counts them, and 0x14 with group 0xFFFFFF clears all groups.

@@ -187,7 +187,7 @@ Partial Public Class Form1
     ''' Puts a tab's labels back to their not-loaded text and clears the file name held by Flash.
     ''' The tab's data buffer is reset separately.
     ''' </summary>
-    Public Sub Form1_vDisplayTabPagInit(ByVal Idx As Int32)
+    Public Sub Form1_vDisplayTabPageInit(ByVal Idx As Int32)
 
         Select Case Idx
             Case 0
@@ -548,7 +548,7 @@ Partial Public Class Form1
         Next
         sTemp = GlblTabCRCHashTotal.Text 'CRCxx Hash Total
         ' This relies on the total label holding exactly one colon, as set by the loaders and
-        ' Form1_vDisplayTabPagInit. For "CRC32 Hash Total: 1234ABCDh" it yields "1234ABCDh", with
+        ' Form1_vDisplayTabPageInit. For "CRC32 Hash Total: 1234ABCDh" it yields "1234ABCDh", with
         ' the trailing h kept.
         sTemp3 = sTemp.Split(":")
         sTemp5 = Trim(sTemp3(1))
@@ -594,7 +594,7 @@ Partial Public Class Form1
         comboboxTab0.SelectedIndex = 0
 
         Call Form1_vTabDataReset(Form1_abTab0Data)
-        Call Form1_vDisplayTabPagInit(0)
+        Call Form1_vDisplayTabPageInit(0)
         Form1_abTabLoadAscFileName(0) = Nothing
 
     End Sub
@@ -612,7 +612,7 @@ Partial Public Class Form1
         comboboxTab1.SelectedIndex = 0
 
         Call Form1_vTabDataReset(Form1_abTab1Data)
-        Call Form1_vDisplayTabPagInit(1)
+        Call Form1_vDisplayTabPageInit(1)
         Form1_abTabLoadAscFileName(1) = Nothing
     End Sub
 
@@ -629,7 +629,7 @@ Partial Public Class Form1
         comboboxTab2.SelectedIndex = 0
 
         Call Form1_vTabDataReset(Form1_abTab2Data)
-        Call Form1_vDisplayTabPagInit(2)
+        Call Form1_vDisplayTabPageInit(2)
         Form1_abTabLoadAscFileName(2) = Nothing
     End Sub
 
@@ -646,7 +646,7 @@ Partial Public Class Form1
         comboboxTab3.SelectedIndex = 0
 
         Call Form1_vTabDataReset(Form1_abTab3Data)
-        Call Form1_vDisplayTabPagInit(3)
+        Call Form1_vDisplayTabPageInit(3)
         Form1_abTabLoadAscFileName(3) = Nothing
     End Sub
 
@@ -663,7 +663,7 @@ Partial Public Class Form1
         comboboxTab4.SelectedIndex = 0
 
         Call Form1_vTabDataReset(Form1_abTab4Data)
-        Call Form1_vDisplayTabPagInit(4)
+        Call Form1_vDisplayTabPageInit(4)
         Form1_abTabLoadAscFileName(4) = Nothing
     End Sub
 
@@ -680,7 +680,7 @@ Partial Public Class Form1
         comboboxTab5.SelectedIndex = 0
 
         Call Form1_vTabDataReset(Form1_abTab5Data)
-        Call Form1_vDisplayTabPagInit(5)
+        Call Form1_vDisplayTabPageInit(5)
         Form1_abTabLoadAscFileName(5) = Nothing
     End Sub
 

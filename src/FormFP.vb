@@ -169,7 +169,7 @@ Public Class FormFP
             lblFPData.Left = 32
             lblManualEntryStr.Text = "{" & Str & "}"
         End If
-        Flash.mFA_sCmdStrManualEnrtyFingerPrintOEM = Str
+        Flash.mFA_sCmdStrManualEntryFingerPrintOEM = Str
 
         UDS_Data_Layer.HintUpdateOEMFPCmdStr()
     End Sub

@@ -300,7 +300,7 @@ Partial Public Class UDS_Data_Layer
 
                     Case "%DIDGetBootloaderID"
                         tmp = CurLine.Split("=")(1).Trim
-                        tmp = Flash.Flash_vExtracDID(tmp)
+                        tmp = Flash.Flash_sExtractDID(tmp)
                         Flash.mFA_sDIDGetBootloaderID = tmp
                         Form1.ToolTipLoadHexFile.SetToolTip(Form1.btnFlashReadVersionMessage, Flash.mFA_sCmdStrGetBootloaderID + " (DID: " + Flash.mFA_sDIDGetBootloaderID.Replace(",", "") + ")")
                         Form1.btnFlashReadVersionMessage.Enabled = True
@@ -313,7 +313,7 @@ Partial Public Class UDS_Data_Layer
 
                     Case "%DIDReadHardwareVerNum"
                         tmp = CurLine.Split("=")(1).Trim
-                        tmp = Flash.Flash_vExtracDID(tmp)
+                        tmp = Flash.Flash_sExtractDID(tmp)
                         Flash.mFA_sDIDReadHardwareVerNum = tmp
                         Form1.ToolTipLoadHexFile.SetToolTip(Form1.btnReadVersionHW, Flash.mFA_sCmdStrReadHardwareVerNum + " (DID: " + Flash.mFA_sDIDReadHardwareVerNum.Replace(",", "") + ")")
                         Form1.btnReadVersionHW.Enabled = True
@@ -326,7 +326,7 @@ Partial Public Class UDS_Data_Layer
 
                     Case "%DIDReadSoftwareVerNum"
                         tmp = CurLine.Split("=")(1).Trim
-                        tmp = Flash.Flash_vExtracDID(tmp)
+                        tmp = Flash.Flash_sExtractDID(tmp)
                         Flash.mFA_sDIDReadSoftwareVerNum = tmp
                         Form1.ToolTipLoadHexFile.SetToolTip(Form1.btnReadVersionSW, Flash.mFA_sCmdStrReadSoftwareVerNum + " (DID: " + Flash.mFA_sDIDReadSoftwareVerNum.Replace(",", "") + ")")
                         Form1.btnReadVersionSW.Enabled = True
@@ -338,7 +338,7 @@ Partial Public Class UDS_Data_Layer
                         Form1.btnAppROMBlankCheck.Visible = True
                     Case "%DIDMemoryBlankCheck"
                         tmp = CurLine.Split("=")(1).Trim
-                        tmp = Flash.Flash_vExtracDID(tmp)
+                        tmp = Flash.Flash_sExtractDID(tmp)
                         Flash.mFA_sDIDMemoryBlankCheck = tmp
                         Form1.ToolTipLoadHexFile.SetToolTip(Form1.btnAppROMBlankCheck, Flash.mFA_sCmdStrMemoryBlankCheck + " (DID: " + Flash.mFA_sDIDMemoryBlankCheck.Replace(",", "") + ")")
                         Form1.btnAppROMBlankCheck.Enabled = True
@@ -350,7 +350,7 @@ Partial Public Class UDS_Data_Layer
                         Form1.btnFlashcheckFlashPreCondition.Visible = True
                     Case "%DIDCheckPreCondition"
                         tmp = CurLine.Split("=")(1).Trim
-                        tmp = Flash.Flash_vExtracDID(tmp)
+                        tmp = Flash.Flash_sExtractDID(tmp)
                         Flash.mFA_sDIDCheckPreCondition = tmp
                         Form1.ToolTipLoadHexFile.SetToolTip(Form1.btnFlashcheckFlashPreCondition, Flash.mFA_sCmdStrCheckPreCondition + " (DID: " + Flash.mFA_sDIDCheckPreCondition.Replace(",", "") + ")")
                         Form1.btnFlashcheckFlashPreCondition.Enabled = True
@@ -362,7 +362,7 @@ Partial Public Class UDS_Data_Layer
                         Form1.btnFlashEraseFlashMemory.Visible = True
                     Case "%DIDEraseMemory"
                         tmp = CurLine.Split("=")(1).Trim
-                        tmp = Flash.Flash_vExtracDID(tmp)
+                        tmp = Flash.Flash_sExtractDID(tmp)
                         Flash.mFA_sDIDEraseMemory = tmp
                         Form1.ToolTipLoadHexFile.SetToolTip(Form1.btnFlashEraseFlashMemory, Flash.mFA_sCmdStrEraseMemory + " (DID: " + Flash.mFA_sDIDEraseMemory.Replace(",", "") + ")")
                         Form1.btnFlashEraseFlashMemory.Enabled = True
@@ -374,7 +374,7 @@ Partial Public Class UDS_Data_Layer
                         Form1.btnGetProgramCRC.Visible = True
                     Case "%DIDGetAppDependency"
                         tmp = CurLine.Split("=")(1).Trim
-                        tmp = Flash.Flash_vExtracDID(tmp)
+                        tmp = Flash.Flash_sExtractDID(tmp)
                         Flash.mFA_sDIDGetAppDependency = tmp
                         Form1.ToolTipLoadHexFile.SetToolTip(Form1.btnGetProgramCRC, Flash.mFA_sCmdStrGetAppDependency + " (DID: " + Flash.mFA_sDIDGetAppDependency.Replace(",", "") + ")")
                         Form1.btnGetProgramCRC.Enabled = True
@@ -386,7 +386,7 @@ Partial Public Class UDS_Data_Layer
                         Form1.btnFlashCheckProgramIntegrity.Visible = True
                     Case "%DIDCheckProgramIntegrity"
                         tmp = CurLine.Split("=")(1).Trim
-                        tmp = Flash.Flash_vExtracDID(tmp)
+                        tmp = Flash.Flash_sExtractDID(tmp)
                         Flash.mFA_sDIDCheckProgramIntegrity = tmp
                         Form1.ToolTipLoadHexFile.SetToolTip(Form1.btnFlashCheckProgramIntegrity, Flash.mFA_sCmdStrCheckProgramIntegrity + " (DID: " + Flash.mFA_sDIDCheckProgramIntegrity.Replace(",", "") + ")")
                         Form1.btnFlashCheckProgramIntegrity.Enabled = True
@@ -399,7 +399,7 @@ Partial Public Class UDS_Data_Layer
                         Form1.btnProgramUpdateDateSupplier.Visible = True
                     Case "%DIDUpdateFlashProgDateSupplier"
                         tmp = CurLine.Split("=")(1).Trim
-                        tmp = Flash.Flash_vExtracDID(tmp)
+                        tmp = Flash.Flash_sExtractDID(tmp)
                         Flash.mFA_sDIDUpdateFlashProgDateSupplier = tmp
                         Form1.ToolTipLoadHexFile.SetToolTip(Form1.btnProgramUpdateDateSupplier, Flash.mFA_sCmdStrUpdateFlashProgDateSupplier + " (DID: " + Flash.mFA_sDIDUpdateFlashProgDateSupplier.Replace(",", "") + ")")
                         Form1.btnProgramUpdateDateSupplier.Enabled = True
@@ -411,7 +411,7 @@ Partial Public Class UDS_Data_Layer
 
                     Case "%DIDUpdateFlashProgDateOEM"
                         tmp = CurLine.Split("=")(1).Trim
-                        tmp = Flash.Flash_vExtracDID(tmp)
+                        tmp = Flash.Flash_sExtractDID(tmp)
                         Flash.mFA_sDIDUpdateFlashProgDateOEM = tmp
                         tmp = Flash.mFA_sCmdStrUpdateFlashProgDateOEM + vbCrLf + " (DID: " + Flash.mFA_sDIDUpdateFlashProgDateOEM.Replace(",", "") + " , Tester ID: " + Flash.mFA_sProgTesterID.Replace(",", "") + ")"
                         Form1.ToolTipLoadHexFile.SetToolTip(Form1.btnProgramUpdateDateOEM, tmp)

@@ -405,13 +405,13 @@ Public Class UDS_Data_Layer
         myStr = Flash.mFA_sCmdStrUpdateFlashProgDateOEM
         myStr = myStr + "  -->  (DID= " + Flash.mFA_sDIDUpdateFlashProgDateOEM.Replace(",", "") + ")" + vbCrLf
         If Not (Flash.mFA_sCmdStrUpdateFlashProgDateOEM = "") Then
-            If (Flash.mFA_sCmdStrManualEnrtyFingerPrintOEM = "") Then
+            If (Flash.mFA_sCmdStrManualEntryFingerPrintOEM = "") Then
                 myStr = myStr + "指纹 Finger Print= (尚未输入 Not Yet Entered)"
             Else
                 If (InStr(Flash.mFA_sCmdStrUpdateFlashProgDateOEM, "{") <> 0) Then
-                    myStr = myStr + "指定数据 Specified Data = {" + Flash.mFA_sCmdStrManualEnrtyFingerPrintOEM + "}"
+                    myStr = myStr + "指定数据 Specified Data = {" + Flash.mFA_sCmdStrManualEntryFingerPrintOEM + "}"
                 Else
-                    myStr = myStr + "全指纹命令 Full Command = " + Flash.mFA_sCmdStrManualEnrtyFingerPrintOEM
+                    myStr = myStr + "全指纹命令 Full Command = " + Flash.mFA_sCmdStrManualEntryFingerPrintOEM
                 End If
             End If
         End If
