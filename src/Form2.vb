@@ -19,7 +19,7 @@ Public Class Form2
     Public Const CmdDefaultSession = "Default Session : 进入默认诊断会话"
     Public Const CmdExtendedSession = "Extended Session : 进入扩展诊断会话"
     Public Const CmdSupplierSession = "Supplier Session : 进入供应商诊断会话"
-    Public Const CmdExtSurityAceess = "Security Access-Ext. Session : 扩展诊断会话安全访问"
+    Public Const CmdExtSecurityAccess = "Security Access-Ext. Session : 扩展诊断会话安全访问"
     Public Const CmdDisableDTC = "Disable DTC : 诊断故障码设置控制请求:关闭"
     Public Const CmdEnableDTC = "Enable DTC : 诊断故障码设置控制请求:启动"
     Public Const CmdStopComm = "Stop Communication : 通讯控制请求:禁止接收和发送"
@@ -106,7 +106,7 @@ Public Class Form2
         listboxCmdList.Items.Add(CmdProgramSession)
         listboxCmdList.Items.Add(CmdSupplierSession)
 
-        listboxCmdList.Items.Add(CmdExtSurityAceess)
+        listboxCmdList.Items.Add(CmdExtSecurityAccess)
         listboxCmdList.Items.Add(CmdProgSecurityAccess)
         listboxCmdList.Items.Add(CmdEnableDTC)
         listboxCmdList.Items.Add(CmdDisableDTC)
@@ -151,7 +151,7 @@ Public Class Form2
         tvBootloader.Nodes(0).Nodes.Add(CmdECUSelectBroadcastID)
         tvBootloader.Nodes(0).Nodes.Add(CmdReadBLVer)
         tvBootloader.Nodes(0).Nodes.Add(CmdExtendedSession)
-        tvBootloader.Nodes(0).Nodes.Add(CmdExtSurityAceess)
+        tvBootloader.Nodes(0).Nodes.Add(CmdExtSecurityAccess)
         tvBootloader.Nodes(0).Nodes.Add(CmdSupplierSession)
         tvBootloader.Nodes(0).Nodes.Add(CmdDisableDTC)
         tvBootloader.Nodes(0).Nodes.Add(CmdStopComm)

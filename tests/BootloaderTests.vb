@@ -256,7 +256,7 @@ Public Class BootloaderTests
             ' Each data tab's file is loaded again when its commands start: this change is what goes out.
             File.WriteAllLines(Path.Combine(b.App.WorkDir, "two.hex"), HexFile("55667788"))
             Dim s = "StartupTab=", d = "DataTab0=", e = "EndingTab="
-            RunSequence(b.App, s & Form2.CmdExtendedSession, s & Form2.CmdExtSurityAceess, s & Form2.CmdReadBLVer & "-", s & Form2.CmdDisableDTC,
+            RunSequence(b.App, s & Form2.CmdExtendedSession, s & Form2.CmdExtSecurityAccess, s & Form2.CmdReadBLVer & "-", s & Form2.CmdDisableDTC,
                         s & Form2.CmdStopComm, s & Form2.CmdCheckPreCond, s & Form2.CmdProgramSession, s & Form2.CmdProgSecurityAccess,
                         d & Form2.CmdEraseMemory, d & Form2.CmdDownLoadDataCRCCheck, d & Form2.CmdCheckTabPageTotalCRC, d & Form2.CmdCheckIntegrity,
                         e & Form2.CmdDateCodeSupplier, e & Form2.CmdDateCodeOEM, e & Form2.CmdReadOEMProgramDateCode, e & Form2.CmdStartComm, e & Form2.CmdECUColdReset)
