@@ -712,7 +712,7 @@ Partial Module Flash
 
     End Function
 
-    Public Function Flash_u32DebugGetTabBufSumCSum16(ByVal TabIdx As Integer, ByVal AddrStart As Integer, ByVal AddrEnd As Integer) As Integer
+    Public Function Flash_iDebugGetTabBufSumCSum16(ByVal TabIdx As Integer, ByVal AddrStart As Integer, ByVal AddrEnd As Integer) As Integer
         '------------------------------------------------------
         Dim SumChkSum16 As Integer = -1
         '------------------------------------------------------
@@ -724,7 +724,7 @@ Partial Module Flash
 
         End Select
 
-        Flash_u32DebugGetTabBufSumCSum16 = SumChkSum16
+        Flash_iDebugGetTabBufSumCSum16 = SumChkSum16
 
     End Function
 

@@ -140,7 +140,7 @@ Module Flash
         Form1.DisplayStr(DispStr)
     End Sub
 
-    Public Function Flash_vGetTotalCRCxxCSum(ByVal StartAddr As Integer, ByVal EndAddr As Integer) As String
+    Public Function Flash_sGetTotalCRCxxCSum(ByVal StartAddr As Integer, ByVal EndAddr As Integer) As String
         Dim sChksums As String
         ' Only the low 24 bits of each address index the buffer.
         StartAddr = StartAddr And Flash_nPageRangeMasked
@@ -460,7 +460,7 @@ Module Flash
     ''' Names must match exactly, including spaces, punctuation and the Chinese text. Anything else
     ''' returns FFh.
     ''' </summary>
-    Public Function Flash_sGetDownLoadCommand(ByVal R As String) As Integer
+    Public Function Flash_iGetDownLoadCommand(ByVal R As String) As Integer
         Dim iTemp As Integer = &HFF
         Select Case R
             Case "ECU Cold Reset : 硬件复位"

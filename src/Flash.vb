@@ -184,22 +184,22 @@ Partial Module Flash
         If (DataAddrEnd < DataAddrStart) Then Return
 
         ' Cleared first so no stale value stays shown when no CRC option is selected.
-        Form1.Form1_vDisplayTabPageCRC32(Form1.TabControlTabIdx, "CRCxx: ----")
+        Form1.Form1_vDisplayTabPageCRCHash(Form1.TabControlTabIdx, "CRCxx: ----")
         If (Form1.optCRC8.Checked.ToString = "True") Then
             Flash_iCRC8CSum = Module_CRC8.CRC8_vCalcChksums(Flash_abBuffer, DataAddrStart, DataAddrEnd)
             Form1.Form1_u32NewCRC = Flash_iCRC8CSum
             S = Flash_iCRC8CSum.ToString("X2")
-            Form1.Form1_vDisplayTabPageCRC32(Form1.TabControlTabIdx, "CRC8  Hash: " + S + "h")
+            Form1.Form1_vDisplayTabPageCRCHash(Form1.TabControlTabIdx, "CRC8  Hash: " + S + "h")
         ElseIf (Form1.optCRC16.Checked.ToString = "True") Then
             Flash_iCRC16CSum = Module_CRC16.CRC16_vCalcChksums(Flash_abBuffer, DataAddrStart, DataAddrEnd)
             Form1.Form1_u32NewCRC = Flash_iCRC16CSum
             S = Flash_iCRC16CSum.ToString("X4")
-            Form1.Form1_vDisplayTabPageCRC32(Form1.TabControlTabIdx, "CRC16 Hash: " + S + "h")
+            Form1.Form1_vDisplayTabPageCRCHash(Form1.TabControlTabIdx, "CRC16 Hash: " + S + "h")
         ElseIf (Form1.optCRC32.Checked.ToString = "True") Then
             Flash_u32CRC32CSum = Module_CRC32.CRC32_vCalcChksums(Flash_abBuffer, DataAddrStart, DataAddrEnd)
             Form1.Form1_u32NewCRC = Flash_u32CRC32CSum
             S = Flash_u32CRC32CSum.ToString("X8")
-            Form1.Form1_vDisplayTabPageCRC32(Form1.TabControlTabIdx, "CRC32 Hash Seg: " + S + "h")
+            Form1.Form1_vDisplayTabPageCRCHash(Form1.TabControlTabIdx, "CRC32 Hash Seg: " + S + "h")
         End If
         ' Byte sums are computed whichever CRC option is set.
         Flash_iByteSumCSum16 = Module_SumChksums.SUMChkSums_vCalc16bitSum(Flash_abBuffer, DataAddrStart, DataAddrEnd)

@@ -560,7 +560,7 @@ Partial Public Class Form1
 
 
             'Get total CRC/ChkSum for the entire address range on display
-            sTotalAddrRangeHashNum = Flash_vGetTotalCRCxxCSum(nAddrRangeStart, nAddrRangeEnd)
+            sTotalAddrRangeHashNum = Flash_sGetTotalCRCxxCSum(nAddrRangeStart, nAddrRangeEnd)
 
             'Tab0 0x000000h - 0x007F09h, Total number of bytes: 32265
             If (optCRC8.Checked = True) Then
@@ -706,7 +706,7 @@ Partial Public Class Form1
             Form1_vGetCompleteAddrRange(Form1_abTab1Data, nAddrRangeStart, nAddrRangeEnd)
 
             'Get total CRC/ChkSum for the entire address range on display
-            sTotalAddrRangeHashNum = Flash_vGetTotalCRCxxCSum(nAddrRangeStart, nAddrRangeEnd)
+            sTotalAddrRangeHashNum = Flash_sGetTotalCRCxxCSum(nAddrRangeStart, nAddrRangeEnd)
 
             'Tab1 0x000000h - 0x007F09h, Total number of bytes: 32265
             If (optCRC8.Checked = True) Then
@@ -844,7 +844,7 @@ Partial Public Class Form1
             Form1_vGetCompleteAddrRange(Form1_abTab2Data, nAddrRangeStart, nAddrRangeEnd)
 
             'Get total CRC/ChkSum for the entire address range on display
-            sTotalAddrRangeHashNum = Flash_vGetTotalCRCxxCSum(nAddrRangeStart, nAddrRangeEnd)
+            sTotalAddrRangeHashNum = Flash_sGetTotalCRCxxCSum(nAddrRangeStart, nAddrRangeEnd)
 
             'Tab2 0x000000h - 0x007F09h, Total number of bytes: 32265
             If (optCRC8.Checked = True) Then
@@ -985,7 +985,7 @@ Partial Public Class Form1
             Form1_vGetCompleteAddrRange(Form1_abTab3Data, nAddrRangeStart, nAddrRangeEnd)
 
             'Get total CRC/ChkSum for the entire address range on display
-            sTotalAddrRangeHashNum = Flash_vGetTotalCRCxxCSum(nAddrRangeStart, nAddrRangeEnd)
+            sTotalAddrRangeHashNum = Flash_sGetTotalCRCxxCSum(nAddrRangeStart, nAddrRangeEnd)
 
             'Tab3 0x000000h - 0x007F09h, Total number of bytes: 32265
             If (optCRC8.Checked = True) Then

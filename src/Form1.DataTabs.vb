@@ -66,7 +66,7 @@ Partial Public Class Form1
             Call DisplayStr(sTemp)
             Call Form1_vGetCompleteAddrRange(Form1_abTab4Data, iChksumStartAddr, iChksumEndAddr)
 
-            sFrmChksum = Flash_vGetTotalCRCxxCSum(iChksumStartAddr, iChksumEndAddr)
+            sFrmChksum = Flash_sGetTotalCRCxxCSum(iChksumStartAddr, iChksumEndAddr)
             ' If no CRC option is checked, the total label keeps its reset text.
             If optCRC8.Checked = True Then
                 lblTab4CRCHashTotal.Text = "CRC8  Hash Total: " + sFrmChksum + "h"
@@ -159,7 +159,7 @@ Partial Public Class Form1
             Call DisplayStr(sTemp)
             Call Form1_vGetCompleteAddrRange(Form1_abTab5Data, iChksumStartAddr, iChksumEndAddr)
 
-            sFrmChksum = Flash_vGetTotalCRCxxCSum(iChksumStartAddr, iChksumEndAddr)
+            sFrmChksum = Flash_sGetTotalCRCxxCSum(iChksumStartAddr, iChksumEndAddr)
             If optCRC8.Checked = True Then
                 lblTab5CRCHashTotal.Text = "CRC8  Hash Total: " + sFrmChksum + "h"
             ElseIf optCRC16.Checked = True Then
@@ -273,7 +273,7 @@ Partial Public Class Form1
                 Me.lblTab5S19StartAddr.Text = T
         End Select
     End Sub
-    Public Sub Form1_vDisplayTabPageCRC32(Idx As Int32, T As String)
+    Public Sub Form1_vDisplayTabPageCRCHash(Idx As Int32, T As String)
 
         Select Case Idx
             Case 0
@@ -694,7 +694,7 @@ Partial Public Class Form1
     Private Sub Form1_vDebugGetChksums(ByRef abBuf(,) As Int32, BufIdx As Int32)
 
         Dim u32ChkSum As UInt32
-        Dim u32TempSum As Int32
+        Dim iTempSum As Int32
         Dim iEndAddr, iStartAddr, iCnt As Int32
         Dim sTemp As String
         iStartAddr = &HFFFFFFF
@@ -725,8 +725,8 @@ Partial Public Class Form1
 
         Call DisplayStr(sTemp)
 
-        u32TempSum = Flash_u32DebugGetTabBufSumCSum16(BufIdx, iStartAddr, iEndAddr)
-        sTemp = "Sum16 Checksum: " + u32TempSum.ToString("X4")
+        iTempSum = Flash_iDebugGetTabBufSumCSum16(BufIdx, iStartAddr, iEndAddr)
+        sTemp = "Sum16 Checksum: " + iTempSum.ToString("X4")
         Call DisplayStr(sTemp + vbCrLf)
 
     End Sub

@@ -402,8 +402,8 @@ Partial Public Class Form1
             sTitle = GetTimeString() + " " + sTitle
         End If
         formXferWindow.DisplayStr(sTitle)
-        Data1 = Flash_sGetDownLoadCommand(sCmdTitle)
-        ' &HFF from Flash_sGetDownLoadCommand with a non-empty title means the title matched no
+        Data1 = Flash_iGetDownLoadCommand(sCmdTitle)
+        ' &HFF from Flash_iGetDownLoadCommand with a non-empty title means the title matched no
         ' known command, so the flash run is aborted.
         If (Data1 = &HFF) And (sCmdTitle <> "") Then
             Flash_vAbort1BtnOperation("  ?? 不明确命令-退出刷写服务! Undefined command- Reflash operation aborted ! ")

@@ -289,7 +289,7 @@ Public Class Form2
         If CmdSeqOpenFileDialog1.ShowDialog() = DialogResult.OK And CmdSeqOpenFileDialog1.FileName.Length > 0 Then
 
             'Check the Auto Command File'
-            If UDS_boUDSIniFileCheck(CmdSeqOpenFileDialog1.FileName) = False Then
+            If Form2_boCmdSeqFileCheck(CmdSeqOpenFileDialog1.FileName) = False Then
                 MsgBox("The selected file is not in OBRETIX Bootloader Auto Command Sequence format", vbExclamation, "Warning!")
                 Exit Sub
             End If
@@ -311,7 +311,7 @@ Public Class Form2
         '----------------------------------------------------------------------------------
         'Reload Bootloader File 
 
-        If UDS_boUDSIniFileCheck(BLCmdSeqFN) = False Then
+        If Form2_boCmdSeqFileCheck(BLCmdSeqFN) = False Then
             instr = "...Warning: the default .fcs file is corrupted !"
             Form1.DisplayStr(instr)
             Exit Sub
@@ -392,7 +392,7 @@ Public Class Form2
     End Sub
 
     '********************************************************************************
-    Private Function UDS_boUDSIniFileCheck(ByVal Fn As String) As Boolean
+    Private Function Form2_boCmdSeqFileCheck(ByVal Fn As String) As Boolean
         Dim sCmdLine As String = ""
         Dim ThisFileIsOK As Boolean
 
@@ -686,7 +686,7 @@ Public Class Form2
         Dim fs As New IO.FileStream(FN, FileMode.Create)
         Dim bWriter As New IO.StreamWriter(fs)
 
-        ' This header text must stay identical to CmdFileTypeID, because UDS_boUDSIniFileCheck
+        ' This header text must stay identical to CmdFileTypeID, because Form2_boCmdSeqFileCheck
         ' accepts a file only if some line equals that constant exactly.
         bWriter.Write("%FileType=OBRETIX ECU Flashing- List Tree Command Sequence" & vbCrLf & vbCrLf)  'Add File Type ID
 

@@ -71,7 +71,7 @@ Public Class FormFP
     Private Sub SaveBLInfoSetting()
 
         Dim BLFingerPrintInfoFS As System.IO.FileStream
-        Dim VehicleInfoFile As System.IO.StreamWriter
+        Dim FPInfoFile As System.IO.StreamWriter
         Dim i As Integer, n As Integer
         Dim sInfoStr As String
 
@@ -81,7 +81,7 @@ Public Class FormFP
         ' FileMode.Create truncates any existing file. Rows are written in list order, which is
         ' the order used to build the command.
         BLFingerPrintInfoFS = New System.IO.FileStream(BLInfoFN, System.IO.FileMode.Create)
-        VehicleInfoFile = New System.IO.StreamWriter(BLFingerPrintInfoFS)
+        FPInfoFile = New System.IO.StreamWriter(BLFingerPrintInfoFS)
 
         n = lvFingerPrintData.Items.Count
         For i = 1 To n
@@ -89,10 +89,10 @@ Public Class FormFP
             sInfoStr = sInfoStr & lvFingerPrintData.Items(i - 1).SubItems(1).Text & ","
             sInfoStr = sInfoStr & lvFingerPrintData.Items(i - 1).SubItems(2).Text & ","
             sInfoStr = sInfoStr & lvFingerPrintData.Items(i - 1).SubItems(3).Text & vbCrLf
-            VehicleInfoFile.Write(sInfoStr)
+            FPInfoFile.Write(sInfoStr)
         Next
 
-        VehicleInfoFile.Close()
+        FPInfoFile.Close()
         boFPInfoChange = False
     End Sub
 

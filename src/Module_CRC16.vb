@@ -18,7 +18,7 @@ Module Module_CRC16
 	''' load CRC16 table and setting the seed to a correct value
 	''' </summary>
 	Private Sub CRC16_vLoadTableSeed()
-		Dim lbPolyNomial As Integer
+		Dim lbTableIdx As Integer
 		Dim bitcount As Integer
 		Dim bitrslt As UInt32
 		Dim strData As String = ""
@@ -44,10 +44,10 @@ Module Module_CRC16
 		CRCSeedActive = CRCSeedNor
 
 		'Generate the CRC table
-		For lbPolyNomial = 0 To 255
+		For lbTableIdx = 0 To 255
 			' Builds an MSB-first table. When bit 15 is clear the shift cannot pass 16 bits, so
 			' only the other branch needs the mask.
-			bitrslt = lbPolyNomial << 8
+			bitrslt = lbTableIdx << 8
 			For bitcount = 0 To 7 Step 1
 				If ((bitrslt And &H8000UL) <> 0) Then
 					bitrslt = ((bitrslt << 1) And &HFFFFUL)
@@ -56,7 +56,7 @@ Module Module_CRC16
 					bitrslt = bitrslt << 1
 				End If
 			Next
-			abCRC16Tab(lbPolyNomial) = bitrslt
+			abCRC16Tab(lbTableIdx) = bitrslt
 		Next
 
 	End Sub
