@@ -610,7 +610,6 @@ Module Flash
         Dim StrIdx As Integer
         Dim HexVal As Byte
         Dim StrLen As Integer
-        Dim FStr2 As String
 
         StrLen = Len(S)
         SubStr = ""
@@ -623,14 +622,11 @@ Module Flash
             SubStr = SubStr & Chr(HexVal)
         Next StrIdx
 
-        FStr2 = SubStr
-        Return FStr2
+        Return SubStr
     End Function
 
     Private Function ExtractHexStr(ByVal S As String) As String
-        Dim FStr As String
-        FStr = S
-        Return FStr
+        Return S
     End Function
 
 

@@ -120,10 +120,6 @@ Partial Module Flash
         Return (False)
     End Function
     Public Function Flash_vLoadS19FileIdx(ByRef Flash_abBuffer() As Integer, ByVal FN As String) As Boolean
-        Dim S1 As String
-        Dim S2 As String
-        Dim S3 As String
-        S1 = "" : S2 = "" : S3 = ""
         If (Module_S19.S19_vLoadS19File(FN, Flash_abBuffer, Flash_iDataAddrStart, Flash_iDataAddrEnd) = True) Then
             Flash_vScanSegmentBlocks(Flash_abBuffer, Flash_iDataAddrStart, Flash_iDataAddrEnd)
             Return (True)
@@ -185,17 +181,17 @@ Partial Module Flash
 
         ' Cleared first so no stale value stays shown when no CRC option is selected.
         Form1.Form1_vDisplayTabPageCRCHash(Form1.TabControlTabIdx, "CRCxx: ----")
-        If (Form1.optCRC8.Checked.ToString = "True") Then
+        If (Form1.optCRC8.Checked) Then
             Flash_iCRC8CSum = Module_CRC8.CRC8_vCalcChksums(Flash_abBuffer, DataAddrStart, DataAddrEnd)
             Form1.Form1_u32NewCRC = Flash_iCRC8CSum
             S = Flash_iCRC8CSum.ToString("X2")
             Form1.Form1_vDisplayTabPageCRCHash(Form1.TabControlTabIdx, "CRC8  Hash: " + S + "h")
-        ElseIf (Form1.optCRC16.Checked.ToString = "True") Then
+        ElseIf (Form1.optCRC16.Checked) Then
             Flash_iCRC16CSum = Module_CRC16.CRC16_vCalcChksums(Flash_abBuffer, DataAddrStart, DataAddrEnd)
             Form1.Form1_u32NewCRC = Flash_iCRC16CSum
             S = Flash_iCRC16CSum.ToString("X4")
             Form1.Form1_vDisplayTabPageCRCHash(Form1.TabControlTabIdx, "CRC16 Hash: " + S + "h")
-        ElseIf (Form1.optCRC32.Checked.ToString = "True") Then
+        ElseIf (Form1.optCRC32.Checked) Then
             Flash_u32CRC32CSum = Module_CRC32.CRC32_vCalcChksums(Flash_abBuffer, DataAddrStart, DataAddrEnd)
             Form1.Form1_u32NewCRC = Flash_u32CRC32CSum
             S = Flash_u32CRC32CSum.ToString("X8")
@@ -395,10 +391,8 @@ Partial Module Flash
     End Sub
     Public Function GetTimeString() As String
         Dim sSec, sMin, sHr As Integer
-        Dim InBetweenStr As String
         Dim Timer1 As System.DateTime
         Timer1 = Date.Now
-        InBetweenStr = ""
         sSec = DateAndTime.Second(Timer1)
         sMin = DateAndTime.Minute(Timer1)
         sHr = DateAndTime.Hour(Timer1)

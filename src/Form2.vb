@@ -76,8 +76,6 @@ Public Class Form2
     '*******************************************************************************
     '*******************************************************************************
     Private Sub Form2_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Dim strTemp As String = ""
-
         Dim FileName As String
 
         ' The window opens 100 px below Form1's top. It goes 300 px left of Form1 when there is
@@ -181,8 +179,6 @@ Public Class Form2
     '*****************************************************************************************
     '格式化重设cmd 清单
     Private Sub Form2_tvBootLoaderReset()
-        Dim strTemp As String = ""
-
         ' The tree always has exactly these eight roots in this order: 0 Startup, 1 to 6 Data Tab0
         ' to Tab5, 7 Ending. Load, save, run and the title code all address tabs by these indices,
         ' and no button removes or moves a root.
@@ -329,7 +325,6 @@ Public Class Form2
     Private Sub Form2_vLoadDataToTab(ByVal FN As String)
 
         Dim fs As New IO.FileStream(FN, FileMode.Open)
-        Dim fileSize As Integer
         Dim bReader As New IO.StreamReader(fs)
         Dim Token() As String
         Dim TokenSize As Integer
@@ -800,10 +795,8 @@ Public Class Form2
 
 
     Public Sub Form2_vAddNodeTitle(iNode As Integer, ByVal D As String)
-        Dim p As Integer
         Dim Dname As String
         Dim strTitle As String
-        Dim pos As Integer
         Dim length As Integer
 
         ' Only indices 1 to 7 are renamed, so the Startup root keeps its fixed title.
@@ -841,7 +834,7 @@ Public Class Form2
     Private Sub btnRunAutoFlash_Click(sender As Object, e As EventArgs) Handles btnRunAutoFlash.Click
         Dim Cmd As String
         Dim NodeCounts As Integer
-        Dim i, j, Idx As Integer
+        Dim i, j As Integer
 
         '*****************************************************************
         '*****************************************************************

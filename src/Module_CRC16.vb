@@ -90,7 +90,7 @@ Module Module_CRC16
 		Dim strCRCInitValue As String
 		Dim iInitValue As Integer
 		Dim iData, iXorIndex, iTableValue, iShiftedNByte As Integer
-		Dim i, j As Integer
+		Dim i As Integer
 
 		strCRCInitValue = Form1.txtboxInitValue.Text
 		strCRCInitValue = UCase(Trim(strCRCInitValue))
@@ -145,11 +145,9 @@ Module Module_CRC16
 	Private Function CRC16_u32ReverseDatabit16(ByVal u32Data As Uint32) As Uint32
 		' Reverses all 32 bits and keeps the upper half, which equals the reversed low 16 bits:
 		' &H0001 becomes &H8000.
-		Dim lbBit32 As Uint32
 		Dim lbBitToReverse As Uint32
 		Dim lbBitMask As Uint32
 		Dim lbRslt As Uint32
-		Dim lbResult As Uint32
 		Dim i As Integer
 
 		lbRslt = 0
@@ -158,23 +156,21 @@ Module Module_CRC16
 
 		For i = 1 To 32
 			If ((u32Data And lbBitToReverse) <> 0) Then
-				lbRslt = CUInt(lbRslt Or lbBitMask)
+				lbRslt = lbRslt Or lbBitMask
 			End If
 			lbBitToReverse = lbBitToReverse >> 1
 			lbBitMask = lbBitMask << 1
 		Next
 
 		'Upper Word Data only available return here
-		lbResult = lbRslt >> &H10
-
-		CRC16_u32ReverseDatabit16 = lbResult
+		CRC16_u32ReverseDatabit16 = lbRslt >> &H10
 	End Function
 
 	''' <summary>
 	''' Only the low 8 bits take part: &amp;H01 becomes &amp;H80, and &amp;H0100 becomes 0.
 	''' </summary>
 	Private Function CRC16_iReverseDatabit8(ByVal iData As Integer) As Integer
-		Dim iBit8, iBitToReverse, iBitMask, iRslt, iResult As Integer
+		Dim iBitToReverse, iBitMask, iRslt As Integer
 		Dim i As Integer
 		iRslt = &H0
 		iBitToReverse = &H80
@@ -188,8 +184,7 @@ Module Module_CRC16
 			iBitMask = iBitMask << 1
 		Next
 
-		iResult = iRslt
-		CRC16_iReverseDatabit8 = iResult
+		CRC16_iReverseDatabit8 = iRslt
 	End Function
 
 #End Region

@@ -137,7 +137,6 @@ Module Module_CRC8
         Dim iCalcCRC As Int32                                       ' Calculate CRC8
         Dim iTableRes As Int32
         Dim strData As String                   ' String Data output from the textbox  
-        Dim u32outCRC As UInt32
 
         '*******************************
         strData = Form1.txtboxInitValue.Text
@@ -196,8 +195,7 @@ Module Module_CRC8
         iCRC = iCRC Xor (Convert.ToUInt32(strData, 16))
 
         ' iCRC is at most &HFF, so the conversion to UInt32 keeps the value.
-        u32outCRC = iCRC
-        Return u32outCRC
+        Return iCRC
 
     End Function
 
