@@ -102,8 +102,8 @@ Module Module_CRC16
 		'initialization
 		Call CRC16_vInit()
 
-		ptrStart = (ptrStart And &HFFFFFF)
-		ptrEnd = ptrEnd And &HFFFFFF
+		ptrStart = (ptrStart And Flash_nPageRangeMasked)
+		ptrEnd = ptrEnd And Flash_nPageRangeMasked
 		For i = ptrStart To ptrEnd Step 1
 			iData = buf(i)
 

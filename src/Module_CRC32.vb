@@ -163,8 +163,8 @@ Module Module_CRC32
 
         ' Masking clears the top 8 bits, so a negative pointer becomes a value up to &HFFFFFF; buf
         ' must still reach ptrEnd.
-        ptrStart = ptrStart And &HFFFFFF
-        ptrEnd = ptrEnd And &HFFFFFF
+        ptrStart = ptrStart And Flash_nPageRangeMasked
+        ptrEnd = ptrEnd And Flash_nPageRangeMasked
 
         ' If ptrStart > ptrEnd no data is processed, and the result is the init value (optionally
         ' reflected) XOR the final value.

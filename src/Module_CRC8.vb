@@ -153,8 +153,8 @@ Module Module_CRC8
         CRC8_vInit()                                            ' Initialize the CRC8 table
 
         ' Clears the top 8 bits, so negative pointers become values up to &HFFFFFF.
-        ptrStart = ptrStart And &HFFFFFF
-        ptrEnd = ptrEnd And &HFFFFFF
+        ptrStart = ptrStart And Flash_nPageRangeMasked
+        ptrEnd = ptrEnd And Flash_nPageRangeMasked
 
         For i = ptrStart To ptrEnd                                'ReadOnly ptrSize
             iDataIn = buf(i)

@@ -44,7 +44,7 @@ Module Module_S19
                 End If
                 lAddr = Convert.ToInt64(Mid(S, 5, iAddrLen * 2), 16)
                 For i = 0 To iCnt - iAddrLen - 2
-                    buf((lAddr + i) And &HFFFFFF) = Convert.ToInt32(Mid(S, 5 + (iAddrLen + i) * 2, 2), 16)
+                    buf((lAddr + i) And Flash_nPageRangeMasked) = Convert.ToInt32(Mid(S, 5 + (iAddrLen + i) * 2, 2), 16)
                 Next
                 If (iCnt > iAddrLen + 1) Then
                     lStart = Math.Min(lStart, lAddr)

@@ -10,8 +10,8 @@ Module Module_SumChksums
         ChkSum = 0 ' Init Checksum
 
         ' Only the low 24 bits of each address are used.
-        ptrStart = (ptrStart And &HFFFFFF)
-        ptrEnd = (ptrEnd And &HFFFFFF)
+        ptrStart = (ptrStart And Flash_nPageRangeMasked)
+        ptrEnd = (ptrEnd And Flash_nPageRangeMasked)
 
         ' Pairs are little-endian, so bytes 34h,12h add 1234h. ptrEnd is inclusive and buf(i + 1)
         ' is read, so the range needs an even length. If ptrStart > ptrEnd, 0 is returned.
@@ -43,8 +43,8 @@ Module Module_SumChksums
 
         ChkSum = 0 ' Init Checksum
 
-        ptrStart = (ptrStart And &HFFFFFF)
-        ptrEnd = (ptrEnd And &HFFFFFF)
+        ptrStart = (ptrStart And Flash_nPageRangeMasked)
+        ptrEnd = (ptrEnd And Flash_nPageRangeMasked)
 
         For i As Integer = ptrStart To ptrEnd
 
