@@ -81,7 +81,7 @@ Partial Module Flash
                 Flash_iDLDataBlockXferSize = 0
                 ' This sum covers start..end of Flash_abTab0Buffer as it is when the request is
                 ' sent. Transfer exit compares the unit's one-byte parameter with it.
-                Flash_iByteSumCSum8 = SUMChkSums_vCalc8bitSum(Flash_abTab0Buffer, Flash_iDLDataAddrStart, Flash_iDLDataAddrEnd)
+                Flash_iByteSumCSum8 = SUMChkSums_iCalc8bitSum(Flash_abTab0Buffer, Flash_iDLDataAddrStart, Flash_iDLDataAddrEnd)
                 Form1.lblDebugAck.Text = "Flash_iByteSumCSum8% : " & Flash_iByteSumCSum8.ToString("X2")
                 Form1.btnFlashDownloadDataXfer.Enabled = False
 
@@ -704,7 +704,7 @@ Partial Module Flash
         Select Case TabIdx
             ' Only index 0 is handled, and any other index returns 0.
             Case 0
-                CRC32 = CRC32_vCalcChksums(Flash_abTab0Buffer, AddrStart, AddrEnd)
+                CRC32 = CRC32_u32CalcChksums(Flash_abTab0Buffer, AddrStart, AddrEnd)
 
         End Select
 
@@ -720,7 +720,7 @@ Partial Module Flash
         Select Case TabIdx
             ' Only index 0 is handled, and any other index returns -1.
             Case 0
-                SumChkSum16 = SUMChkSums_vCalc16bitSum(Flash_abTab0Buffer, AddrStart, AddrEnd)
+                SumChkSum16 = SUMChkSums_iCalc16bitSum(Flash_abTab0Buffer, AddrStart, AddrEnd)
 
         End Select
 

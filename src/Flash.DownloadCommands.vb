@@ -398,7 +398,7 @@ Partial Module Flash
 
             Case 22 ' 2.1.3 Program Dependency checking
 
-                i = Flash_vChkProgramDependency()
+                i = Flash_iChkProgramDependency()
                 If i = 1 Then
                     ' Result in progress: exit without operation
                 ElseIf i = 0 Then

@@ -6,7 +6,7 @@ Partial Module Flash
     Private Flash_iRequestDelayCounter As Integer
 
     ''' <summary>
-    ''' 128 is the fail value of Flash_vChkProgramDependency, which uses 0 for done and 1 for in
+    ''' 128 is the fail value of Flash_iChkProgramDependency, which uses 0 for done and 1 for in
     ''' progress.
     ''' </summary>
     Const OpErrGeneral As Integer = &H80
@@ -292,7 +292,7 @@ Partial Module Flash
         End Select
     End Sub
 
-    Public Function Flash_vChkProgramDependency() As Integer    ' Return 0 for Success, 1 in progress, >=128 for Fail
+    Public Function Flash_iChkProgramDependency() As Integer    ' Return 0 for Success, 1 in progress, >=128 for Fail
         Dim strTmp, str1 As String, str2 As String
         Dim bFnReply As Byte
         Dim strCmd As String, strStart As String, strSize As String

@@ -149,11 +149,11 @@ Module Flash
         ' digits for CRC8, CRC16 or CRC32.
         sChksums = "00000000"
         If Form1.optCRC8.Checked Then
-            sChksums = CRC8_vCalcChksums(Flash_abTab0Buffer, StartAddr, EndAddr).ToString("X2")
+            sChksums = CRC8_u32CalcChksums(Flash_abTab0Buffer, StartAddr, EndAddr).ToString("X2")
         ElseIf Form1.optCRC16.Checked Then
-            sChksums = CRC16_vCalcChksums(Flash_abTab0Buffer, StartAddr, EndAddr).ToString("X4")
+            sChksums = CRC16_u32CalcChksums(Flash_abTab0Buffer, StartAddr, EndAddr).ToString("X4")
         ElseIf Form1.optCRC32.Checked Then
-            sChksums = CRC32_vCalcChksums(Flash_abTab0Buffer, StartAddr, EndAddr).ToString("X8")
+            sChksums = CRC32_u32CalcChksums(Flash_abTab0Buffer, StartAddr, EndAddr).ToString("X8")
         End If
         Return sChksums
     End Function

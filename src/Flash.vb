@@ -29,7 +29,7 @@ Partial Module Flash
     ''' </summary>
     Dim Flash_iS19StrData(256) As Integer
 
-    Private Function Flash_vExtractHexStr(ByVal H As String) As Boolean
+    Private Function Flash_boExtractHexStr(ByVal H As String) As Boolean
         Dim i As Integer
         Dim FinalAddr As Integer
         Dim iData As Integer
@@ -100,27 +100,27 @@ Partial Module Flash
         End If
         Return (True)
     End Function
-    Public Function Flash_vLoadS19File(ByVal Idex As Integer, ByVal FN As String) As Boolean
+    Public Function Flash_boLoadS19File(ByVal Idex As Integer, ByVal FN As String) As Boolean
         ' Every index loads into the same Tab0 buffer; an index outside 0 to 5 returns False
         ' without loading.
         Select Case Idex
             Case 0
-                Return (Flash_vLoadS19FileIdx(Flash_abTab0Buffer, FN))
+                Return (Flash_boLoadS19FileIdx(Flash_abTab0Buffer, FN))
             Case 1
-                Return (Flash_vLoadS19FileIdx(Flash_abTab0Buffer, FN))
+                Return (Flash_boLoadS19FileIdx(Flash_abTab0Buffer, FN))
             Case 2
-                Return (Flash_vLoadS19FileIdx(Flash_abTab0Buffer, FN))
+                Return (Flash_boLoadS19FileIdx(Flash_abTab0Buffer, FN))
             Case 3
-                Return (Flash_vLoadS19FileIdx(Flash_abTab0Buffer, FN))
+                Return (Flash_boLoadS19FileIdx(Flash_abTab0Buffer, FN))
             Case 4
-                Return (Flash_vLoadS19FileIdx(Flash_abTab0Buffer, FN))
+                Return (Flash_boLoadS19FileIdx(Flash_abTab0Buffer, FN))
             Case 5
-                Return (Flash_vLoadS19FileIdx(Flash_abTab0Buffer, FN))
+                Return (Flash_boLoadS19FileIdx(Flash_abTab0Buffer, FN))
         End Select
         Return (False)
     End Function
-    Public Function Flash_vLoadS19FileIdx(ByRef Flash_abBuffer() As Integer, ByVal FN As String) As Boolean
-        If (Module_S19.S19_vLoadS19File(FN, Flash_abBuffer, Flash_iDataAddrStart, Flash_iDataAddrEnd) = True) Then
+    Public Function Flash_boLoadS19FileIdx(ByRef Flash_abBuffer() As Integer, ByVal FN As String) As Boolean
+        If (Module_S19.S19_boLoadS19File(FN, Flash_abBuffer, Flash_iDataAddrStart, Flash_iDataAddrEnd) = True) Then
             Flash_vScanSegmentBlocks(Flash_abBuffer, Flash_iDataAddrStart, Flash_iDataAddrEnd)
             Return (True)
         Else
@@ -128,12 +128,12 @@ Partial Module Flash
         End If
     End Function
     ''' <summary>
-    ''' The Intel HEX twin of Flash_vLoadS19File: indexes 0 to 5 load into the Tab0 buffer. Records
+    ''' The Intel HEX twin of Flash_boLoadS19File: indexes 0 to 5 load into the Tab0 buffer. Records
     ''' 00 (data), 01 (end), 02 (segment base x16) and 04 (linear base, upper 16 bits) are used; 03
     ''' and 05 are ignored. A bad record stops the load with False, as does a file that can't be
     ''' read or holds no data.
     ''' </summary>
-    Public Function Flash_vLoadIntelHexFile(ByVal Idex As Integer, ByVal FN As String) As Boolean
+    Public Function Flash_boLoadIntelHexFile(ByVal Idex As Integer, ByVal FN As String) As Boolean
         Dim H As String
         Dim iBaseAddr As Integer = 0
         Dim boData As Boolean = False
@@ -146,8 +146,8 @@ Partial Module Flash
             For Each H In System.IO.File.ReadAllLines(FN)
                 H = Trim(H)
                 If (H = "") Then Continue For
-                ' The validity check reports a bad record; Flash_vExtractHexStr then splits it.
-                If (Flash_boCheckIntelHexStrValidity(H) = False) OrElse (Flash_vExtractHexStr(H) = False) Then Return (False)
+                ' The validity check reports a bad record; Flash_boExtractHexStr then splits it.
+                If (Flash_boCheckIntelHexStrValidity(H) = False) OrElse (Flash_boExtractHexStr(H) = False) Then Return (False)
                 Select Case Flash_iHexExtendCtrlCode
                     Case 0
                         Flash_vFillBuffer(Flash_abTab0Buffer, iBaseAddr, Flash_iHexStrAddr)
@@ -182,25 +182,25 @@ Partial Module Flash
         ' Cleared first so no stale value stays shown when no CRC option is selected.
         Form1.Form1_vDisplayTabPageCRCHash(Form1.TabControlTabIdx, "CRCxx: ----")
         If (Form1.optCRC8.Checked) Then
-            Flash_iCRC8CSum = Module_CRC8.CRC8_vCalcChksums(Flash_abBuffer, DataAddrStart, DataAddrEnd)
+            Flash_iCRC8CSum = Module_CRC8.CRC8_u32CalcChksums(Flash_abBuffer, DataAddrStart, DataAddrEnd)
             Form1.Form1_u32NewCRC = Flash_iCRC8CSum
             S = Flash_iCRC8CSum.ToString("X2")
             Form1.Form1_vDisplayTabPageCRCHash(Form1.TabControlTabIdx, "CRC8  Hash: " + S + "h")
         ElseIf (Form1.optCRC16.Checked) Then
-            Flash_iCRC16CSum = Module_CRC16.CRC16_vCalcChksums(Flash_abBuffer, DataAddrStart, DataAddrEnd)
+            Flash_iCRC16CSum = Module_CRC16.CRC16_u32CalcChksums(Flash_abBuffer, DataAddrStart, DataAddrEnd)
             Form1.Form1_u32NewCRC = Flash_iCRC16CSum
             S = Flash_iCRC16CSum.ToString("X4")
             Form1.Form1_vDisplayTabPageCRCHash(Form1.TabControlTabIdx, "CRC16 Hash: " + S + "h")
         ElseIf (Form1.optCRC32.Checked) Then
-            Flash_u32CRC32CSum = Module_CRC32.CRC32_vCalcChksums(Flash_abBuffer, DataAddrStart, DataAddrEnd)
+            Flash_u32CRC32CSum = Module_CRC32.CRC32_u32CalcChksums(Flash_abBuffer, DataAddrStart, DataAddrEnd)
             Form1.Form1_u32NewCRC = Flash_u32CRC32CSum
             S = Flash_u32CRC32CSum.ToString("X8")
             Form1.Form1_vDisplayTabPageCRCHash(Form1.TabControlTabIdx, "CRC32 Hash Seg: " + S + "h")
         End If
         ' Byte sums are computed whichever CRC option is set.
-        Flash_iByteSumCSum16 = Module_SumChksums.SUMChkSums_vCalc16bitSum(Flash_abBuffer, DataAddrStart, DataAddrEnd)
+        Flash_iByteSumCSum16 = Module_SumChksums.SUMChkSums_iCalc16bitSum(Flash_abBuffer, DataAddrStart, DataAddrEnd)
         Form1.Form1_u32NewSumCSum = Flash_iByteSumCSum16
-        Flash_iByteSumCSum8 = Module_SumChksums.SUMChkSums_vCalc8bitSum(Flash_abBuffer, DataAddrStart, DataAddrEnd)
+        Flash_iByteSumCSum8 = Module_SumChksums.SUMChkSums_iCalc8bitSum(Flash_abBuffer, DataAddrStart, DataAddrEnd)
     End Sub
     Private Function Flash_sExtractS19DataStr(ByRef Flash_abBuffer() As Integer, ByVal S19Type As String, ByVal S19Cnt As String, ByVal S19Addr As String, ByVal S19Data As String, ByVal S19CS As String) As String
         Dim S19FinalAddr As Integer

@@ -505,14 +505,14 @@ Partial Public Class Form1
 
         If sExtension = ".S19" Then
 
-            If Flash_vLoadS19File(TabControlTabIdx, HexFN) = False Then
+            If Flash_boLoadS19File(TabControlTabIdx, HexFN) = False Then
                 Exit Sub
 
             End If
 
         ElseIf sExtension = ".HEX" Then
 
-            If Flash_vLoadIntelHexFile(TabControlTabIdx, HexFN) = False Then
+            If Flash_boLoadIntelHexFile(TabControlTabIdx, HexFN) = False Then
                 Exit Sub
 
             End If
@@ -661,14 +661,14 @@ Partial Public Class Form1
 
         If sExtension = ".S19" Then
 
-            If Flash_vLoadS19File(TabControlTabIdx, HexFN) = False Then
+            If Flash_boLoadS19File(TabControlTabIdx, HexFN) = False Then
                 Exit Sub
 
             End If
 
         ElseIf sExtension = ".HEX" Then
 
-            If Flash_vLoadIntelHexFile(TabControlTabIdx, HexFN) = False Then
+            If Flash_boLoadIntelHexFile(TabControlTabIdx, HexFN) = False Then
                 Exit Sub
 
             End If
@@ -799,14 +799,14 @@ Partial Public Class Form1
 
         If sExtension = ".S19" Then
 
-            If Flash_vLoadS19File(TabControlTabIdx, HexFN) = False Then
+            If Flash_boLoadS19File(TabControlTabIdx, HexFN) = False Then
                 Exit Sub
 
             End If
 
         ElseIf sExtension = ".HEX" Then
 
-            If Flash_vLoadIntelHexFile(TabControlTabIdx, HexFN) = False Then
+            If Flash_boLoadIntelHexFile(TabControlTabIdx, HexFN) = False Then
                 Exit Sub
 
             End If
@@ -938,14 +938,14 @@ Partial Public Class Form1
 
         If sExtension = ".S19" Then
 
-            If Flash_vLoadS19File(TabControlTabIdx, HexFN) = False Then
+            If Flash_boLoadS19File(TabControlTabIdx, HexFN) = False Then
                 Exit Sub
 
             End If
 
         ElseIf sExtension = ".HEX" Then
 
-            If Flash_vLoadIntelHexFile(TabControlTabIdx, HexFN) = False Then
+            If Flash_boLoadIntelHexFile(TabControlTabIdx, HexFN) = False Then
                 Exit Sub
 
             End If

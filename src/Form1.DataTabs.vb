@@ -31,11 +31,11 @@ Partial Public Class Form1
             Case ".S19"
                 ' A failed load exits after the reset, leaving the tab cleared and the download
                 ' group unchanged.
-                If Not Flash.Flash_vLoadS19File(TabControlTabIdx, sFN) Then
+                If Not Flash.Flash_boLoadS19File(TabControlTabIdx, sFN) Then
                     Exit Sub
                 End If
             Case ".HEX"
-                If Not Flash.Flash_vLoadIntelHexFile(TabControlTabIdx, sFN) Then
+                If Not Flash.Flash_boLoadIntelHexFile(TabControlTabIdx, sFN) Then
                     Exit Sub
                 End If
             Case Else
@@ -129,11 +129,11 @@ Partial Public Class Form1
         Select Case UCase(Microsoft.VisualBasic.Right(sFN, 4))
 
             Case ".S19"
-                If Not Flash.Flash_vLoadS19File(TabControlTabIdx, sFN) Then
+                If Not Flash.Flash_boLoadS19File(TabControlTabIdx, sFN) Then
                     Exit Sub
                 End If
             Case ".HEX"
-                If Not Flash.Flash_vLoadIntelHexFile(TabControlTabIdx, sFN) Then
+                If Not Flash.Flash_boLoadIntelHexFile(TabControlTabIdx, sFN) Then
                     Exit Sub
                 End If
             Case Else

@@ -686,49 +686,49 @@ Public Class Form2
         bWriter.Write("%FileType=OBRETIX ECU Flashing- List Tree Command Sequence" & vbCrLf & vbCrLf)  'Add File Type ID
 
         'Startup Init
-        CmdLine = Form2_vWriteCmdToFile(0)
+        CmdLine = Form2_sWriteCmdToFile(0)
         If CmdLine <> "" Then
             bWriter.Write(CmdLine & vbCrLf)
         End If
 
         'Data Tab0
-        CmdLine = Form2_vWriteCmdToFile(1)
+        CmdLine = Form2_sWriteCmdToFile(1)
         If CmdLine <> "" Then
             bWriter.Write(CmdLine & vbCrLf)
         End If
 
         'Data Tab1
-        CmdLine = Form2_vWriteCmdToFile(2)
+        CmdLine = Form2_sWriteCmdToFile(2)
         If CmdLine <> "" Then
             bWriter.Write(CmdLine & vbCrLf)
         End If
 
         'Data Tab2
-        CmdLine = Form2_vWriteCmdToFile(3)
+        CmdLine = Form2_sWriteCmdToFile(3)
         If CmdLine <> "" Then
             bWriter.Write(CmdLine & vbCrLf)
         End If
 
         'Data Tab3
-        CmdLine = Form2_vWriteCmdToFile(4)
+        CmdLine = Form2_sWriteCmdToFile(4)
         If CmdLine <> "" Then
             bWriter.Write(CmdLine & vbCrLf)
         End If
 
         'Data Tab4
-        CmdLine = Form2_vWriteCmdToFile(5)
+        CmdLine = Form2_sWriteCmdToFile(5)
         If CmdLine <> "" Then
             bWriter.Write(CmdLine & vbCrLf)
         End If
 
         'Data Tab5
-        CmdLine = Form2_vWriteCmdToFile(6)
+        CmdLine = Form2_sWriteCmdToFile(6)
         If CmdLine <> "" Then
             bWriter.Write(CmdLine & vbCrLf)
         End If
 
         'Ending Tab
-        CmdLine = Form2_vWriteCmdToFile(7)
+        CmdLine = Form2_sWriteCmdToFile(7)
         If CmdLine <> "" Then
             bWriter.Write(CmdLine & vbCrLf)
         End If
@@ -741,7 +741,7 @@ Public Class Form2
     End Sub
 
     '*****************************************************************************
-    Private Function Form2_vWriteCmdToFile(ByVal iNode As Integer) As String
+    Private Function Form2_sWriteCmdToFile(ByVal iNode As Integer) As String
         Dim i As Integer
         Dim NodeCounts As Integer
         Dim SaveCmdLine As String = ""
@@ -789,7 +789,7 @@ Public Class Form2
             instr += CmdHeaderText & "=" & CmdName & CheckedStr & vbCrLf
         Next
 
-        Form2_vWriteCmdToFile = instr
+        Form2_sWriteCmdToFile = instr
 
     End Function
 

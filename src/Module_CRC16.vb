@@ -86,7 +86,7 @@ Module Module_CRC16
 	''' inclusive and cut to 24 bits. Example: poly 1021, init FFFF, no reversal and XOR 0000 over
 	''' the ASCII bytes of "123456789" give 29B1.
 	''' </summary>
-	Function CRC16_vCalcChksums(ByRef buf() As Integer, ByVal ptrStart As Integer, ByVal ptrEnd As Integer) As Uint32
+	Function CRC16_u32CalcChksums(ByRef buf() As Integer, ByVal ptrStart As Integer, ByVal ptrEnd As Integer) As Uint32
 		Dim strCRCInitValue As String
 		Dim iInitValue As Integer
 		Dim iData, iXorIndex, iTableValue, iShiftedNByte As Integer
@@ -135,7 +135,7 @@ Module Module_CRC16
 		iInitValue = iInitValue Xor Convert.ToUInt32(strCRCInitValue, 16)
 
 
-		CRC16_vCalcChksums = iInitValue
+		CRC16_u32CalcChksums = iInitValue
 	End Function
 
 

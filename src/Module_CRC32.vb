@@ -16,7 +16,7 @@ Module Module_CRC32
     '==============================================================================================
     Private Sub CRC32_vLoadTableSeed()
         ' Pads the final-XOR and polynomial textboxes to 8 hex digits, then fills abCRC32Tab.
-        ' CRC32_vCalcChksums parses the final-XOR text later and depends on this padding.
+        ' CRC32_u32CalcChksums parses the final-XOR text later and depends on this padding.
         Dim iA As Int32                 ' iCounter, based on Polynomial size
         Dim iB As Int32                 ' iCounter_repeat, based on input Data
         Dim u32Remainder As UInt32
@@ -123,10 +123,10 @@ Module Module_CRC32
 
 
     '***********************************************************************************************
-    '  Function Name  : CRC32_vCalcChksums
+    '  Function Name  : CRC32_u32CalcChksums
     '  Description    : Calculates the CRC Checksum on the output (convert from Module_CRC32.bas).
     '  Parameters     : ByRef buf() As Int32, ByVal ptrStart As Int32, ByVal ptrEnd As Int32
-    '  Output         : CRC32_vCalcChksums
+    '  Output         : CRC32_u32CalcChksums
     '  Dependencies   : CRC32_vInit, CRC32_vLoadTableSeed
     '  Documentation  : Autosar_SWS_CRCLibrary.pdf (Document Version 2.0.0)
     '                   AUTOSAR Standard Core
@@ -134,7 +134,7 @@ Module Module_CRC32
     '                   Document Status: Final
     '                   Part of Release: 4.4
     '****************************************************************
-    Public Function CRC32_vCalcChksums(ByRef buf() As Int32, ByVal ptrStart As Int32, ByVal ptrEnd As Int32) _
+    Public Function CRC32_u32CalcChksums(ByRef buf() As Int32, ByVal ptrStart As Int32, ByVal ptrEnd As Int32) _
         As UInt32
 
         ' buf holds byte values 0 to 255 from ptrStart to ptrEnd inclusive, and entries equal to

@@ -14,7 +14,7 @@ Module Module_CRC8
     '==============================================================================================
     Private Sub CRC8_vLoadTableSeed()
         ' Pads the final-XOR and polynomial textboxes to 2 hex digits, then fills abCRC8Tab. The
-        ' final-XOR text is parsed later by CRC8_vCalcChksums.
+        ' final-XOR text is parsed later by CRC8_u32CalcChksums.
         Dim iA As Int32                                 ' iCounter, based on Polynomial size
         Dim iB As Int32                                 ' iCounter_repeat, based on input Data
         Dim u32Remainder As UInt32
@@ -113,10 +113,10 @@ Module Module_CRC8
 
 
     '***********************************************************************************************
-    '  Function Name  : CRC8_vCalcChksums
+    '  Function Name  : CRC8_u32CalcChksums
     '  Description    : Calculates the CRC Checksum on the output (convert from Module_CRC8.bas).
     '  Parameters     : ByRef buf() As Int32, ByVal ptrStart As Int32, ByVal ptrEnd As Int32
-    '  Output         : CRC8_vCalcChksums
+    '  Output         : CRC8_u32CalcChksums
     '  Dependencies   : CRC8_vInit, CRC8_vLoadTableSeed
     '  Documentation  : Autosar_SWS_CRCLibrary.pdf (Document Version 2.0.0)
     '                   AUTOSAR Standard Core
@@ -124,10 +124,10 @@ Module Module_CRC8
     '                   Document Status: Final
     '                   Part of Release: 4.4
     '****************************************************************
-    Public Function CRC8_vCalcChksums(ByRef buf() As Int32, ByVal ptrStart As Int32, ByVal ptrEnd As Int32) _
+    Public Function CRC8_u32CalcChksums(ByRef buf() As Int32, ByVal ptrStart As Int32, ByVal ptrEnd As Int32) _
         As UInt32
 
-        ' Same buffer rules as CRC32_vCalcChksums: bytes from ptrStart to ptrEnd inclusive, &HFFFF
+        ' Same buffer rules as CRC32_u32CalcChksums: bytes from ptrStart to ptrEnd inclusive, &HFFFF
         ' skipped, other values must be 0 to 255. With polynomial 07 and init, reflection and XOR
         ' all off, "123456789" gives F4.
         Dim iCRC As Int32                                           ' Total sum of CRC8 on Data

@@ -7,7 +7,7 @@ Module Module_S19
     ''' as the Intel HEX side does and stops the load with False, as does a file that can't be read
     ''' or holds no data.
     ''' </summary>
-    Public Function S19_vLoadS19File(ByVal FN As String, ByRef buf() As Integer, ByRef AddrStart As Integer, ByRef AddrEnd As Integer) As Boolean
+    Public Function S19_boLoadS19File(ByVal FN As String, ByRef buf() As Integer, ByRef AddrStart As Integer, ByRef AddrEnd As Integer) As Boolean
         Dim S As String
         Dim iAddrLen, iCnt, iSum, i As Integer
         Dim lAddr As Long

@@ -3,7 +3,7 @@ Module Module_SumChksums
     ' calculate checksum over the content of buf[]
     ' ptrStart, ptrEnd = start/End address to calculate checsum
     ' return checksum as int
-    Public Function SUMChkSums_vCalc16bitSum(ByRef buf() As Integer, ByVal ptrStart As Integer, ByVal ptrEnd As Integer) As Integer
+    Public Function SUMChkSums_iCalc16bitSum(ByRef buf() As Integer, ByVal ptrStart As Integer, ByVal ptrEnd As Integer) As Integer
 
         Dim buf_l, buf_h, buf_w, ChkSum As Integer
 
@@ -37,7 +37,7 @@ Module Module_SumChksums
     ' calculat checksum over the content of buf[]
     ' ptrStart, ptrEnd = start/End address to calculate checsum
     ' return checksum as int
-    Public Function SUMChkSums_vCalc8bitSum(ByRef buf() As Integer, ByVal ptrStart As Integer, ByVal ptrEnd As Integer) As Integer
+    Public Function SUMChkSums_iCalc8bitSum(ByRef buf() As Integer, ByVal ptrStart As Integer, ByVal ptrEnd As Integer) As Integer
 
         Dim buf_w, ChkSum As Integer
 
