@@ -100,10 +100,10 @@ Partial Module Flash
         End If
         Return (True)
     End Function
-    Public Function Flash_boLoadS19File(ByVal Idex As Integer, ByVal FN As String) As Boolean
+    Public Function Flash_boLoadS19File(ByVal Idx As Integer, ByVal FN As String) As Boolean
         ' Every index loads into the same Tab0 buffer; an index outside 0 to 5 returns False
         ' without loading.
-        Select Case Idex
+        Select Case Idx
             Case 0
                 Return (Flash_boLoadS19FileIdx(Flash_abTab0Buffer, FN))
             Case 1
@@ -133,11 +133,11 @@ Partial Module Flash
     ''' and 05 are ignored. A bad record stops the load with False, as does a file that can't be
     ''' read or holds no data.
     ''' </summary>
-    Public Function Flash_boLoadIntelHexFile(ByVal Idex As Integer, ByVal FN As String) As Boolean
+    Public Function Flash_boLoadIntelHexFile(ByVal Idx As Integer, ByVal FN As String) As Boolean
         Dim H As String
         Dim iBaseAddr As Integer = 0
         Dim boData As Boolean = False
-        If (Idex < 0) Or (Idex > 5) Then Return (False)
+        If (Idx < 0) Or (Idx > 5) Then Return (False)
         ' Start is set to FFFFFFFFh (the highest masked value) and End to 0, so Flash_vFillBuffer
         ' moves both to the first data byte.
         Flash_iDataAddrStart = -1

@@ -145,7 +145,7 @@ Module Module_CRC32
         Dim iDataIn As Int32
         Dim iTableIdx As Int32
         Dim u32CalcCRC As UInt32                ' Calculate CRC32
-        Dim u32TableIdx As UInt32
+        Dim u32ShiftedCRC As UInt32
         Dim strData As String                   ' String Data output from the textbox  
 
         '*******************************
@@ -182,14 +182,14 @@ Module Module_CRC32
 
                 ' Calculate vCRC
                 '   1. CRC = CRC ^ byte;                    => iTableIdx = CRC Shift to Right by 3 bytes Xor iDataIn 
-                '   2. CRC = ( CRC << 8 ) ^ crc_table[Idx]; => u32TableIdx = CRC Shift to Left by 1 byte
+                '   2. CRC = ( CRC << 8 ) ^ crc_table[Idx]; => u32ShiftedCRC = CRC Shift to Left by 1 byte
                 '                                              u32CalcCRC = crc_table[iTableIdx]                
                 iTableIdx = (u32CRC >> 24) Xor iDataIn
                 ' The top byte was consumed by the index, so shifting it out keeps the register at
                 ' 32 bits.
-                u32TableIdx = u32CRC << 8
+                u32ShiftedCRC = u32CRC << 8
                 u32CalcCRC = abCRC32Tab(iTableIdx)
-                u32CRC = u32TableIdx Xor u32CalcCRC
+                u32CRC = u32ShiftedCRC Xor u32CalcCRC
             End If
         Next i
 
