@@ -22,7 +22,6 @@ Module Module_CRC16
 		Dim bitcount As Integer
 		Dim bitrslt As UInt32
 		Dim strData As String = ""
-		Dim strMessage As String = ""
 
 		' An empty polynomial defaults to 1021. The text is then zero-padded or cut to its last
 		' four hex digits: "21" becomes "0021", "11021" becomes "1021".
