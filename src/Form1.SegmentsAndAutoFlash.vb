@@ -92,7 +92,7 @@ Partial Public Class Form1
             End If
         End If
     End Sub
-    Public Sub Form1_sRemoveLeading00(ByRef T As String)
+    Public Sub Form1_vRemoveLeading00(ByRef T As String)
         '2022jun04 - remove multiple leading 00s
         T = "00000000" + T
         T = Microsoft.VisualBasic.Right(T, 8)
