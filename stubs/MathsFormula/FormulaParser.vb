@@ -1,4 +1,4 @@
-' Stand-in for the outside library MathsFormula.dll: the formula parser that Form1.13.vb calculation calls.
+' Stand-in for the outside library MathsFormula.dll: the formula parser that Form1.FormulaAndBootloader.vb calculation calls.
 Option Strict On
 Option Explicit On
 
