@@ -21,12 +21,12 @@ Partial Public Class Form1
         Dim j, intDataValueCount, tempSeed As Integer
         Dim boLineAccepted, boHeaderLineFound, boExitLoop, boExitDoEvents As Boolean
         Dim intBkgColor As Byte
-        Dim boDisplayFileSaved As Boolean
+        Dim boTxIDStdAtStart As Boolean
         Dim boDataSeparatorIsTab As Boolean
         '
         'Variables for Repeat-Loop
-        Dim boDoContinueOnUnmatchVerify As Boolean
-        Dim boDoContinueOnNegativeResponse As Boolean
+        Dim boStopOnUnmatchVerify As Boolean
+        Dim boStopOnNegativeResponse As Boolean
         Dim boLogData As Boolean
         Dim boRepeatLoopFound, boLoopContinue As Boolean
         Dim boScriptDisplayInitial, boScriptTxDisplayOn, boScriptRxDisplayOn As Boolean
@@ -41,7 +41,7 @@ Partial Public Class Form1
         Dim FileSaveWriterOpen As System.IO.StreamWriter
         Dim TextFileLine() As String
         Dim strVariableList() As String
-        Dim strBroadCastName(5) As String
+        Dim strShowParts(5) As String
         '
         Dim aryScriptDataStr() As Byte
         ReDim aryScriptDataStr(120)
@@ -60,10 +60,10 @@ Partial Public Class Form1
         Dim strDefineType As String
         Dim strDefineName As String
         Dim strDefineValue As String
-        boDoContinueOnUnmatchVerify = False        'Stop (True) or continue (False) when Reply Data String does not match
-        boDoContinueOnNegativeResponse = True                'Stop (True) or continue (False) when Negative Response received
+        boStopOnUnmatchVerify = False        'Stop (True) or continue (False) when Reply Data String does not match
+        boStopOnNegativeResponse = True                'Stop (True) or continue (False) when Negative Response received
         boExitDoEvents = True                    'Exit setting
-        boDisplayFileSaved = True
+        boTxIDStdAtStart = True
         boDataSeparatorIsTab = False
         boScriptDisplayInitial = True
         intRepeatLoopCycleCount = 0                 'no of nested Repeat
@@ -159,9 +159,9 @@ Partial Public Class Form1
         ' This records the Tx ID choice at the start, because SETTXID lines can change it and it
         ' is put back after the script ends.
         If optTxIDStd.Checked Then
-            boDisplayFileSaved = True
+            boTxIDStdAtStart = True
         Else
-            boDisplayFileSaved = False
+            boTxIDStdAtStart = False
         End If
         ' Empty names mark free slots for VARIABLE, CONSTANT and ECUADDRESS, so every run starts
         ' with empty tables and no names left from a previous script.
@@ -434,15 +434,15 @@ Partial Public Class Form1
                                 'Reply Data Not match Expected data
                                 ReplyDataNotMatchCount = ReplyDataNotMatchCount + 1
                                 strTextLine &= "...Note  注意:  Reply data string not match 回复资料字串不匹配 !" + vbCrLf
-                                If boDoContinueOnUnmatchVerify Then
-                                    'Abort Command if boDoContinueOnUnmatchVerify = True (stop on unmatch)
+                                If boStopOnUnmatchVerify Then
+                                    'Abort Command if boStopOnUnmatchVerify = True (stop on unmatch)
                                     strTextLine &= "...Stop Scripting Operation! 运作停止!"
                                     DisplayStr(strTextLine & vbCrLf)
                                     ' Leaving here keeps boScriptActive True, so the closing
                                     ' banner reports a normal end rather than an abort.
                                     Exit Do
                                 Else
-                                    'Continue operation if boDoContinueOnUnmatchVerify = False
+                                    'Continue operation if boStopOnUnmatchVerify = False
                                     'Script will continue..., display message & do not abort script
                                     strTextLine &= "...Continue Scripting Operation! 继续执行脚本操作!"
                                     DisplayStr(strTextLine)
@@ -796,11 +796,11 @@ Partial Public Class Form1
                                     If strSeedPairLast = "STOP" Then
                                         ' True means stop on a Nak; the check runs after each
                                         ' line.
-                                        boDoContinueOnNegativeResponse = True
+                                        boStopOnNegativeResponse = True
                                         strTextLine = "...Scripting operation will stop on Negative Message Response 脚本操作将在负面消息响应时停止"
                                         DisplayStr(strTextLine)
                                     ElseIf strSeedPairLast = "CONTINUE" Or strSeedPairLast = "CONT" Then
-                                        boDoContinueOnNegativeResponse = False
+                                        boStopOnNegativeResponse = False
                                         strTextLine = "...Scripting operation will continue on Negative Message Response 负面消息响应时将继续执行脚本操作"
                                         DisplayStr(strTextLine)
                                     Else
@@ -811,11 +811,11 @@ Partial Public Class Form1
                                     End If
                                 Case "REPLYDATANOTMATCH"
                                     If strSeedPairLast = "STOP" Then
-                                        boDoContinueOnUnmatchVerify = True
+                                        boStopOnUnmatchVerify = True
                                         strTextLine = "...Scripting operation will stop on Unmatch Message Response 脚本操作将在不匹配消息响应时停止"
                                         DisplayStr(strTextLine)
                                     ElseIf strSeedPairLast = "CONTINUE" Or strSeedPairLast = "CONT" Then
-                                        boDoContinueOnUnmatchVerify = False
+                                        boStopOnUnmatchVerify = False
                                         strTextLine = "...Scripting operation will continue on Unmatch Message Response 在不匹配的消息响应中，脚本操作将继续"
                                         DisplayStr(strTextLine)
                                     Else
@@ -893,9 +893,9 @@ Partial Public Class Form1
                                 ' so index 1 exists even when nothing follows the "=". Example:
                                 ' "CMDSTRTX=ON" splits into "CMDSTRTX", "ON ", " ", " " and "",
                                 ' and trimming gives "ON".
-                                strBroadCastName = (strTextLine + " = = =").Split("=")
-                                strSeedPair = Trim(strBroadCastName(0))
-                                strSeedPairLast = Trim(strBroadCastName(1))
+                                strShowParts = (strTextLine + " = = =").Split("=")
+                                strSeedPair = Trim(strShowParts(0))
+                                strSeedPairLast = Trim(strShowParts(1))
                                 strSeedPair = strSeedPair.Replace("COMMANDSTRINGALL", "CMDSTRALL")
                                 strSeedPair = strSeedPair.Replace("COMMANDSTRINGTX", "CMDSTRTX")
                                 strSeedPair = strSeedPair.Replace("COMMANDSTRINGRX", "CMDSTRRX")
@@ -1137,7 +1137,7 @@ Partial Public Class Form1
             If Not TxReplyStr = "" Then TxReplyStrLast = TxReplyStr
             ' True means stop on a Nak, which is the default set at the start. Leaving here keeps
             ' boScriptActive as it is, so the normal end banner follows.
-            If boDoContinueOnNegativeResponse Then
+            If boStopOnNegativeResponse Then
                 If Mid(TxReplyStr, 1, 6) = "Nak >>" Then
                     strTextLine = ".... Negative Response received! Abort/Stop operation ! 收到负面回应,运作停止 !"
                     DisplayStr(strTextLine + vbCrLf)
@@ -1162,7 +1162,7 @@ EndOfScriptOperation:           'GOTO point in case of script error
         btnScriptAbort.Visible = False
         ' This restores the Tx ID radio button recorded before the script ran, whatever SETTXID
         ' lines chose.
-        If boDisplayFileSaved Then
+        If boTxIDStdAtStart Then
             optTxIDStd.Checked = True
         Else
             optTxIDAlt.Checked = True
