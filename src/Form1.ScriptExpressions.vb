@@ -269,14 +269,14 @@ Partial Public Class Form1
         Dim TempL As Long
         Dim CalValString As String
         Dim CalTVal As Long
-        Dim UnwantedVal As Int32
+        Dim Mask32 As Int32
 
         OutS = ""
         CaltHex = ""
         V = ""
         LL = 0
         I = 0
-        UnwantedVal = Convert.ToInt32("FFFFFFFF", 16)
+        Mask32 = Convert.ToInt32("FFFFFFFF", 16)
         KeyCharPos = InStr(D, "=")
         If KeyCharPos = 0 Then
             OutS = "...Warning警报:  Formula Error 公式错误 -> " & D
@@ -320,7 +320,7 @@ Partial Public Class Form1
                 UpdateOprandValue(CS)
                 TempL = calculation(CS)
 
-                TempL = TempL And UnwantedVal
+                TempL = TempL And Mask32
                 CS = Trim(EqParts(0).Replace("@V", ""))
                 ' The index after "@V" is hexadecimal, so "@V0A" is slot 10.
                 VD = Convert.ToInt32(CS, 16)
@@ -365,7 +365,7 @@ Partial Public Class Form1
 
             '---- assign calculated val to variable
             CalTVal = calculation(V)
-            CalTVal = CalTVal And UnwantedVal
+            CalTVal = CalTVal And Mask32
             ScriptDataVal(VD) = CalTVal
             OutS = "..." & ScriptDataNameOriginal(VD) & " = " & Trim(Str(CalTVal)) & " (" & BlankLeading0(CalTVal.ToString("X8")) & "h)"
 
@@ -489,9 +489,9 @@ Partial Public Class Form1
         Dim V2 As Integer
         Dim K As String
         Dim O1 As String
-        Dim OK As String
-        Dim OA As String
-        Dim OB As String
+        Dim ElseExp As String
+        Dim CondExp As String
+        Dim ThenExp As String
         Dim V As String
 
         V = D
@@ -526,20 +526,20 @@ Partial Public Class Form1
                 Return ("")
             End If
 
-            OA = Trim(Mid(D, F1 + 2, (F2 - F1 - 3)))
+            CondExp = Trim(Mid(D, F1 + 2, (F2 - F1 - 3)))
 
             ' Without ELSE, the false result is "".
             If F3 = 0 Then
-                OB = Trim(Mid(D, F2 + 4, Len(D) - F2 - 3))
-                OK = ""
+                ThenExp = Trim(Mid(D, F2 + 4, Len(D) - F2 - 3))
+                ElseExp = ""
             Else
-                OB = Trim(Mid(D, F2 + 4, F3 - F2 - 4))
-                OK = Trim(Mid(D, F3 + 4))
+                ThenExp = Trim(Mid(D, F2 + 4, F3 - F2 - 4))
+                ElseExp = Trim(Mid(D, F3 + 4))
             End If
         ElseIf F4 <> 0 And F5 > F4 Then
-            OA = Trim(Mid(D, 1, F4 - 1))
-            OB = Trim(Mid(D, F4 + 1, F5 - F4 - 1))
-            OK = Trim(Mid(D, F5 + 1))
+            CondExp = Trim(Mid(D, 1, F4 - 1))
+            ThenExp = Trim(Mid(D, F4 + 1, F5 - F4 - 1))
+            ElseExp = Trim(Mid(D, F5 + 1))
         Else
             '---------------- incorrect syntax -----
             O1 = "...Warning: Incorrect If_Then_Else declaration 不正确的If_Then_Else声明"
@@ -547,77 +547,77 @@ Partial Public Class Form1
             Return ("")
         End If
         '-------------------------------------------
-        I = InStr(OA, "!=", vbTextCompare)
+        I = InStr(CondExp, "!=", vbTextCompare)
         If I <> 0 Then
-            K = Trim(Mid(OA, 1, I - 1))
-            O1 = Trim(Mid(OA, I + 2))
+            K = Trim(Mid(CondExp, 1, I - 1))
+            O1 = Trim(Mid(CondExp, I + 2))
             V1 = calculation(K)
             V2 = calculation(O1)
             If V1 <> V2 Then
-                ' OB is the result when the test holds, OK when it fails.
-                V = OB
+                ' ThenExp is the result when the test holds, ElseExp when it fails.
+                V = ThenExp
             Else
-                V = OK
+                V = ElseExp
             End If
         Else
-            I = InStr(OA, "<=", vbTextCompare)
+            I = InStr(CondExp, "<=", vbTextCompare)
             If I <> 0 Then
-                K = Trim(Mid(OA, 1, I - 1))
-                O1 = Trim(Mid(OA, I + 2))
+                K = Trim(Mid(CondExp, 1, I - 1))
+                O1 = Trim(Mid(CondExp, I + 2))
                 V1 = calculation(K)
                 V2 = calculation(O1)
                 If V1 <= V2 Then
-                    V = OB
+                    V = ThenExp
                 Else
-                    V = OK
+                    V = ElseExp
                 End If
             Else
-                I = InStr(OA, "<", vbTextCompare)
+                I = InStr(CondExp, "<", vbTextCompare)
                 If I <> 0 Then
-                    K = Trim(Mid(OA, 1, I - 1))
-                    O1 = Trim(Mid(OA, I + 1))
+                    K = Trim(Mid(CondExp, 1, I - 1))
+                    O1 = Trim(Mid(CondExp, I + 1))
                     V1 = calculation(K)
                     V2 = calculation(O1)
                     If V1 < V2 Then
-                        V = OB
+                        V = ThenExp
                     Else
-                        V = OK
+                        V = ElseExp
                     End If
                 Else
-                    I = InStr(OA, ">=", vbTextCompare)
+                    I = InStr(CondExp, ">=", vbTextCompare)
                     If I <> 0 Then
-                        K = Trim(Mid(OA, 1, I - 1))
-                        O1 = Trim(Mid(OA, I + 2))
+                        K = Trim(Mid(CondExp, 1, I - 1))
+                        O1 = Trim(Mid(CondExp, I + 2))
                         V1 = calculation(K)
                         V2 = calculation(O1)
                         If V1 >= V2 Then
-                            V = OB
+                            V = ThenExp
                         Else
-                            V = OK
+                            V = ElseExp
                         End If
                     Else
-                        I = InStr(OA, ">", vbTextCompare)
+                        I = InStr(CondExp, ">", vbTextCompare)
                         If I <> 0 Then
-                            K = Trim(Mid(OA, 1, I - 1))
-                            O1 = Trim(Mid(OA, I + 1))
+                            K = Trim(Mid(CondExp, 1, I - 1))
+                            O1 = Trim(Mid(CondExp, I + 1))
                             V1 = calculation(K)
                             V2 = calculation(O1)
                             If V1 > V2 Then
-                                V = OB
+                                V = ThenExp
                             Else
-                                V = OK
+                                V = ElseExp
                             End If
                         Else
-                            I = InStr(OA, "=", vbTextCompare)
+                            I = InStr(CondExp, "=", vbTextCompare)
                             If I <> 0 Then
-                                K = Trim(Mid(OA, 1, I - 1))
-                                O1 = Trim(Mid(OA, I + 1))
+                                K = Trim(Mid(CondExp, 1, I - 1))
+                                O1 = Trim(Mid(CondExp, I + 1))
                                 V1 = calculation(K)
                                 V2 = calculation(O1)
                                 If V1 = V2 Then
-                                    V = OB
+                                    V = ThenExp
                                 Else
-                                    V = OK
+                                    V = ElseExp
                                 End If
                             Else
                                 O1 = "...Warning: Missing or unknown Logical Operator found 找到缺少或未知的逻辑运算符"
