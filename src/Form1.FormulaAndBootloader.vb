@@ -6,11 +6,11 @@ Partial Public Class Form1
     Private Function calculation(ByVal formula As String) As Long
         Dim idx As Integer
         Dim FormulaStatementNum As Integer
-        Dim Left As String, Right As String, Oprator As String
+        Dim Left As String, Right As String, OperatorStr As String
         Dim FP_result As Integer
         Dim rightBitShiftPos As Integer
         Dim leftBitShiftPos As Integer
-        Dim modulationPos As Integer
+        Dim moduloPos As Integer
         Dim FormulaResult As String = ""
         Dim operandValue As Long
 
@@ -18,10 +18,10 @@ Partial Public Class Form1
         ' Operator positions are taken after the placeholders are replaced with values, so they
         ' index the formula that is cut. Only one shift or modulo is handled, checked in the
         ' order >>, <<, %. For example, "8 >> 2" gives 2 and "17 % 5" gives 2.
-        UpdateOprandValue(formula)              'Substitute the Operand with variable name
+        UpdateOperandValue(formula)              'Substitute the Operand with variable name
         rightBitShiftPos = InStr(1, formula, ">>")
         leftBitShiftPos = InStr(1, formula, "<<")
-        modulationPos = InStr(1, formula, "%")
+        moduloPos = InStr(1, formula, "%")
         If rightBitShiftPos Then
             Left = Trim(Mid(formula, 1, rightBitShiftPos - 1))
             Right = Trim(Mid(formula, rightBitShiftPos + 2))
@@ -38,9 +38,9 @@ Partial Public Class Form1
             operandValue = operandValue << Convert.ToInt32(Right)
             calculation = operandValue
             Exit Function
-        ElseIf modulationPos Then
-            Left = Trim(Mid(formula, 1, modulationPos - 1))
-            Right = Trim(Mid(formula, modulationPos + 1))
+        ElseIf moduloPos Then
+            Left = Trim(Mid(formula, 1, moduloPos - 1))
+            Right = Trim(Mid(formula, moduloPos + 1))
             operandValue = Convert.ToInt64(Left)
             operandValue = operandValue Mod Convert.ToInt32(Right)
             calculation = operandValue
@@ -88,10 +88,10 @@ Partial Public Class Form1
                 Left = Space(1000)
                 Right = Space(1000)
                 Dim Result As String = Space(1000)
-                Oprator = Space(1000)
+                OperatorStr = Space(1000)
                 Dim Token As String = Space(1000)
 
-                FP_result = FormulaParserLib_GetStatement(idx, Left, Right, Result, Oprator, Token)
+                FP_result = FormulaParserLib_GetStatement(idx, Left, Right, Result, OperatorStr, Token)
 
                 If FP_result <> 1 Then
                     calculation = 0
@@ -104,7 +104,7 @@ Partial Public Class Form1
                 Left = Left.Substring(0, Len(RTrim(Left)) - 1)
                 Right = Right.Substring(0, Len(RTrim(Right)) - 1)
                 Result = Result.Substring(0, Len(RTrim(Result)) - 1)
-                Oprator = Oprator.Substring(0, Len(RTrim(Oprator)) - 1)
+                OperatorStr = OperatorStr.Substring(0, Len(RTrim(OperatorStr)) - 1)
                 Token = Token.Substring(0, Len(RTrim(Token)) - 1)
 
                 If Len(Result) > 0 And Len(Left) > 0 And Len(Right) > 0 And Len(Token) > 0 Then
@@ -288,8 +288,8 @@ Partial Public Class Form1
         Dim NewSn As String
         Dim strArray() As String  'spit data string to array
 
-        Dim ExitLoop As Boolean = False
-        ExitLoop = True                 'exit the loop, without find the unknow operand
+        Dim NameFound As Boolean = False
+        NameFound = True                 'stays True while every name is found
 
         ' The formula is split on single spaces, so a name must stand apart from operators. "V_X +
         ' 1" is resolved, while "V_X+1" is one token that matches no name and is reported
@@ -307,7 +307,7 @@ Partial Public Class Form1
             If Len(strTemp) > 2 Then            'check any possible operand length
                 If Mid(strTemp, 1, 2) = "V_" Then
 
-                    ExitLoop = False
+                    NameFound = False
                     For j = 0 To UBofScriptData        'find the operand in the variable array
                         OldSn = Trim(ScriptDataName(j))
                         ' Name arrays are filled from slot 0 without gaps, so the first empty name
@@ -320,12 +320,12 @@ Partial Public Class Form1
                             ' Only this token is replaced, so a longer name that begins with
                             ' this one is left for its own turn.
                             strArray(i) = NewSn
-                            ExitLoop = True
+                            NameFound = True
                             Exit For   'found, then break the for loop
                         End If
                     Next j
 
-                    If Not ExitLoop Then   'check incase the for loop not found any variable
+                    If Not NameFound Then   'check incase the for loop not found any variable
                         DisplayStr("?? " + strTemp + " -> Undefined Variable 未定义的变量 ")
                         ' Returns False at the first undefined name, and D is left unchanged.
                         Return 0
@@ -333,37 +333,37 @@ Partial Public Class Form1
 
                 ElseIf Mid(strTemp, 1, 2) = "C_" Then
 
-                    ExitLoop = False
+                    NameFound = False
                     For j = 0 To UBound(ScriptConstantName)        'find the operand in the constant array
                         OldSn = Trim(ScriptConstantName(j))
                         If OldSn = "" Then Exit For   'exit the for loop
                         NewSn = "@C" + Trim(j.ToString("X2")) + Space(1)
                         If OldSn = strTemp Then
                             strArray(i) = NewSn
-                            ExitLoop = True
+                            NameFound = True
                             Exit For   'found, then break the for loop
                         End If
                     Next j
 
-                    If Not ExitLoop Then   'check incase the for loop not found any variable
+                    If Not NameFound Then   'check incase the for loop not found any variable
                         DisplayStr("?? " + strTemp + " -> Undefined Variable 未定义的定值 ")
                         Return 0
                     End If
 
                 ElseIf Mid(strTemp, 1, 2) = "A_" Then
-                    ExitLoop = False
+                    NameFound = False
                     For j = 0 To UBound(ScriptECUAddrName)        'find the operand in the address array
                         OldSn = Trim(ScriptECUAddrName(j))
                         If OldSn = "" Then Exit For   'exit the for loop
                         NewSn = "@A" + Trim(j.ToString("X2")) + Space(1)
                         If OldSn = strTemp Then
                             strArray(i) = NewSn
-                            ExitLoop = True
+                            NameFound = True
                             Exit For   'found, then break the for loop
                         End If
                     Next j
 
-                    If Not ExitLoop Then   'check incase the for loop not found any variable
+                    If Not NameFound Then   'check incase the for loop not found any variable
                         DisplayStr("?? " + strTemp + " -> Undefined ECU Memory Address 未定义的ECU內存地址 ")
                         Return 0
                     End If
@@ -374,11 +374,11 @@ Partial Public Class Form1
         Q = Join(strArray, " ")       'the tokens with their names replaced
         D = Trim(Q)                   'copy the working copy back to the orginal string
         ' Also True when the formula holds no V_, C_ or A_ name.
-        Return ExitLoop
+        Return NameFound
 
     End Function
 
-    Private Sub UpdateOprandValue(ByRef D As String)
+    Private Sub UpdateOperandValue(ByRef D As String)
         Dim i As Integer
         Dim UBofScriptData As Integer
         Dim TempStr As String

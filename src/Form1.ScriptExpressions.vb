@@ -106,7 +106,7 @@ Partial Public Class Form1
         LineConvertHexToDec(D)
 
         If Not UpdateFormulaStr(D) Then Return False
-        UpdateOprandValue(D)
+        UpdateOperandValue(D)
 
         S = MathCheckIfThenElse(D)
 
@@ -123,7 +123,7 @@ Partial Public Class Form1
 
         LineConvertHexToDec(D) 'convert any hex -> dec
         If Not UpdateFormulaStr(D) Then Return 0 'convert any variable name -> value
-        UpdateOprandValue(D) 'expand variable pseudo name -> @Vnn
+        UpdateOperandValue(D) 'expand variable pseudo name -> @Vnn
         PauseTime2 = MathCheckIfThenElse(D) 'returning a pause time in millisec
         If PauseTime2 = "" Then Return 0 'a false IF without ELSE, or a syntax warning: no pause
         PauseTime1 = Convert.ToInt32(PauseTime2)
@@ -232,7 +232,7 @@ Partial Public Class Form1
                 PreOutStr = PreOutStr & "," & Token
             Else
                 ' Longer tokens are evaluated as expressions, and only the low byte is kept.
-                UpdateOprandValue(RawToken)
+                UpdateOperandValue(RawToken)
                 TempVal = calculation(RawToken)
                 TempVal = TempVal And &HFF
                 PreOutStr = PreOutStr & "," & TempVal.ToString("X2")
@@ -317,7 +317,7 @@ Partial Public Class Form1
                 '---------------
                 EqParts = V.Split("="c)
                 CS = EqParts(1)
-                UpdateOprandValue(CS)
+                UpdateOperandValue(CS)
                 TempL = calculation(CS)
 
                 TempL = TempL And Mask32
@@ -331,7 +331,7 @@ Partial Public Class Form1
             End If
 
             '============== some fast return options ===========
-            UpdateOprandValue(V)
+            UpdateOperandValue(V)
             ' Display commands arrive as the result value. They act on the log and skip the
             ' assignment.
             If V = "NEWLINE" Or V = "BLANKLINE" Then

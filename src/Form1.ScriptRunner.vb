@@ -673,7 +673,7 @@ Partial Public Class Form1
                             ' The result of UpdateFormulaStr is not checked here; only the
                             ' IsNumeric test below decides whether the value is usable.
                             UpdateFormulaStr(strSeedPair)
-                            UpdateOprandValue(strSeedPair)
+                            UpdateOperandValue(strSeedPair)
                             If Not IsNumeric(strSeedPair) Then
                                 'Repeat value cannot be converted into a number
                                 strTextLine = "...Err: Repeat Value is not a number 重复值不是数字!"

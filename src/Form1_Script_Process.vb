@@ -24,7 +24,7 @@ Partial Public Class Form1
         Dim grpS() As String
         Dim dValue As Decimal = 1
         Dim boOK As Boolean
-        Dim boDtype, boVtype, boBtype As Integer
+        Dim iFTypePos, iVTypePos, iBTypePos As Integer
         Dim Values() As String
         Dim Groups() As String
 
@@ -59,15 +59,15 @@ Partial Public Class Form1
 
         ' If more than one type marker is present, F wins over V and V wins over B.
         iPos = InStr(sUnit, "(F;")      '=====F=====(F Part; Start Byte; Length; Data Type)=====================================
-        boDtype = iPos
+        iFTypePos = iPos
         iPos = InStr(sUnit, "(V;")      '=====V=====(V Part; Start Byte; Length; Data Type; XXX=Value | YYY=Value | .....)======
-        boVtype = iPos
+        iVTypePos = iPos
         iPos = InStr(sUnit, "(B;")      '=====B=====(B Part; Start Byte; Length; Bit0=Desc; Bit1=Desc .... Bitx=Desc)================
-        boBtype = iPos
+        iBTypePos = iPos
 
-        If boDtype Then
+        If iFTypePos Then
 
-            iPos = boDtype
+            iPos = iFTypePos
             sName = Trim(Mid(sUnit, 1, iPos - 1))
             sF1 = Mid(sUnit, iPos + 3)
 
@@ -181,8 +181,8 @@ Partial Public Class Form1
                 End If
             End If
 
-        ElseIf boVtype Then
-            iPos = boVtype
+        ElseIf iVTypePos Then
+            iPos = iVTypePos
             sName = Trim(Mid(sUnit, 1, iPos - 1))
             sF1 = Mid(sUnit, iPos + 3)
 
@@ -259,8 +259,8 @@ Partial Public Class Form1
                 End If
             End If
 
-        ElseIf boBtype Then
-            iPos = boBtype
+        ElseIf iBTypePos Then
+            iPos = iBTypePos
             sName = Trim(Mid(sUnit, 1, iPos - 1))
             sF1 = Mid(sUnit, iPos + 3)
 
