@@ -804,9 +804,6 @@ Partial Public Class Form1
     Public Sub SetProgramUpdateDateOEM(ByVal boScreenConfirmation As Boolean)
         Dim E As String, Q As String
         Dim i, j As Integer
-        Dim strArray() As String  'spit data string to array
-        Q = mFA_sCmdStrUpdateFlashProgDateOEM
-        strArray = Q.Split(","c)
         Q = mFA_sCmdStrUpdateFlashProgDateOEM
         ' The text from "{" to "}" is replaced by the manual entry fingerprint. Mid up to i - 2
         ' also drops the character before "{", and a comma is put back. For example, "2E,DID,{FP}"

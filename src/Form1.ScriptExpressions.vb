@@ -132,9 +132,7 @@ Partial Public Class Form1
         PauseTime1 = PauseTime1 And &H7FFFFFFF
         If PauseTime1 > 600000 Then PauseTime1 = 600000
 
-        PauseTime2 = PauseTime1.ToString
-
-        Return PauseTime2
+        Return PauseTime1
     End Function
 
     Private Function VerifyReply(ByVal Resp As String, ByVal Ref As String) As Boolean

@@ -131,7 +131,6 @@ Partial Public Class Form1
                 ' reaches the command list.
                 If Len(strTextLine) > 2 Then
                     'if it contains at least one char
-                    strResult = Mid$(strTextLine, 1, 2)
                     If Not (Mid$(strTextLine, 1, 2)) = "//" Then
                         'the line cannot start with "//"
                         If m < n Then   'stop loading file when array size is reached
@@ -377,7 +376,6 @@ Partial Public Class Form1
                 ElseIf strSeedPair = "RX" Then
                     'Second parameter is RX, expecting reply data
                     'Received Strings for CAN Tool, compare the reply data string
-                    tmpStr = Trim(Mid$(arr(0), 3, Len(arr(0)) - 2))
                     tmpStr = Mid$(arr(0), 3, Len(arr(0)) - 2)
                     tmpStr = Replace(tmpStr, "(", "")
                     tmpStr = Trim(Replace(tmpStr, ")", ""))

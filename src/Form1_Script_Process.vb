@@ -229,7 +229,6 @@ Partial Public Class Form1
                 Next
 
                 'input string such as "{0_ROL=ROL|1_ROR=ROR|2_1/2_ROR=HALFR}" groups(2)
-                Groups(2) = Groups(2)
                 Groups(2) = Groups(2).Replace("{", "")
                 Groups(2) = Groups(2).Replace("}", "")
                 Values = Groups(2).Split("|")
@@ -307,7 +306,6 @@ Partial Public Class Form1
                 Next
 
                 'input string such as "{0=Desc|1=Desc|2=Desc}" groups(2)
-                Groups(2) = Groups(2)
                 Groups(2) = Groups(2).Replace("{", "")
                 Groups(2) = Groups(2).Replace("}", "")
                 Values = Groups(2).Split("|")
@@ -502,14 +500,12 @@ EndInterp:
     'Option to get the Response Pending Value from outside configurable 
     '===================================================================================================================================================================
     Private Sub CB_ReqCorrRxRespPendWaitTimeExt_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CB_ReqCorrRxRespPendWaitTimeExt.CheckedChanged
-        Dim Temp_int As Integer
 
         If (CB_ReqCorrRxRespPendWaitTimeExt.Checked = True) Then
             UDS_Data_Layer.UDS_iReqCorrRxRespPendWaitTime = UDS_Data_Layer.UDS_iReqCorrRxRespPendWaitTimeExt
         Else
             UDS_Data_Layer.UDS_iReqCorrRxRespPendWaitTime = UDS_Data_Layer.UDS_iReqCorrRxRespPendWaitTimeStd
         End If
-        Temp_int = UDS_Data_Layer.UDS_iReqCorrRxRespPendWaitTime
     End Sub
     '===================================================================================================================================================================
     Private Sub btnScriptAbort_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnScriptAbort.Click
