@@ -757,7 +757,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub btnFlashCommCtrl03_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnFlashCommCtrl03.Click
-        Flash_vSetDownloadCmd(nVariableSize)
+        Flash_vSetDownloadCmd(15)
     End Sub
 
 
@@ -845,7 +845,7 @@ Partial Public Class Form1
 
     Private Sub btnFlashEraseFlashMemory_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnFlashEraseFlashMemory.Click
         Form1_vCopySelectedTabData(TabControl1.SelectedIndex)
-        Flash_vSetDownloadCmd(TabDataSize)
+        Flash_vSetDownloadCmd(20)
     End Sub
 
 
