@@ -14,8 +14,8 @@ Partial Public Class Form1
     Private Sub UDS_vSendCmdStringInFile()
         'Read a Text file containing a list of UDS scripting command strings and execute them one by one.
         'Configuration file - contain UDS command strings, one on each line.
-        Dim strCmdTemp, strSeedPair, strSeedPairLast As String
-        strSeedPairLast = ""
+        Dim strCmdTemp, strParam, strParamValue As String
+        strParamValue = ""
         Dim strFileName, strTextLine As String
         Dim m, n, intCr, intPosition, intOutcome, i, p, q As Integer
         Dim j, intDataValueCount, tempSeed As Integer
@@ -272,9 +272,9 @@ Partial Public Class Form1
                 ' If symbol used for the line, then it is a command line.
                 TxReplyStr = ""
                 'Get the Second parameter to identify the relevant CAN IDs
-                strSeedPair = Mid$(strTextLine, 1, 2)
+                strParam = Mid$(strTextLine, 1, 2)
                 'If second parameter = "TX" then this is the command description for UDS command
-                If strSeedPair = "TX" Then
+                If strParam = "TX" Then
                     UDS_sLastTxRdDataByIDDesc = ""
                     'Received Diagnostic commands for CAN Tool, format and send it
                     tmpStr2 = Mid$(arr(0), 3, Len(arr(0)) - 2)
@@ -292,23 +292,23 @@ Partial Public Class Form1
                                 ' In ISO 14229 terms, 10h is the diagnostic session control
                                 ' service and the last byte is its subfunction. The leading 02
                                 ' counts the two bytes after it.
-                                strSeedPair = "02,10,01"
+                                strParam = "02,10,01"
                             ElseIf arr(1) = "PROGRAMMING" Then
                                 tmpStr = "Start Diagnostic Session: Programming 进入编程诊断会话"
-                                strSeedPair = "02,10,02"
+                                strParam = "02,10,02"
                             ElseIf arr(1) = "EXTENDED" Then
                                 tmpStr = "Start Diagnostic Session: Extended 进入扩展诊断会话"
-                                strSeedPair = "02,10,03"
+                                strParam = "02,10,03"
                             ElseIf arr(1) = "SYSTEMSUPPLIER" Then
                                 tmpStr = "Start Diagnostic Session: System Supplier 进入ECU供应商自定义诊断会话"
-                                strSeedPair = "02,10,61"
+                                strParam = "02,10,61"
                             Else
                                 tmpStr = ""
-                                strSeedPair = ""
+                                strParam = ""
                             End If
-                            If strSeedPair <> "" Then
+                            If strParam <> "" Then
                                 'If matching the session command then send the Tx data
-                                UDS_vSendCmdByDirectString(tmpStr, strSeedPair)
+                                UDS_vSendCmdByDirectString(tmpStr, strParam)
                                 ' A session change starts with no stored reply. If the request got
                                 ' one, the step at the end of the pass stores it again.
                                 TxReplyStrLast = ""
@@ -328,9 +328,9 @@ Partial Public Class Form1
                                 tmpStr = "Request Security Seed 请求种子:类型 " & arr(1) & "h"
                                 ' This follows the same layout as the session requests: two bytes
                                 ' follow, service 27h and the seed type written in the script.
-                                strSeedPair = "02,27," & arr(1)
+                                strParam = "02,27," & arr(1)
                                 intScriptSeedType = Convert.ToInt32(arr(1), 16)
-                                UDS_vSendCmdByDirectString(tmpStr, strSeedPair)
+                                UDS_vSendCmdByDirectString(tmpStr, strParam)
                                 ' The key is sent only when the seed request got a reply starting
                                 ' with "Ack >>".
                                 If Mid(TxReplyStr, 1, 6) = "Ack >>" Then
@@ -340,22 +340,22 @@ Partial Public Class Form1
                             End If
                         Case Else
                             'Send UDS command only if it is not one of the Generic command keywords
-                            strSeedPair = arr(1)
+                            strParam = arr(1)
                             ' Commas get spaces around them and double spaces are narrowed before
                             ' the hex, constant and formula substitutions.
-                            strSeedPair = strSeedPair.Replace(",", " , ")       'check for ","
-                            strSeedPair = strSeedPair.Replace("  ", " ")        'check for longer space
-                            LineConvertHexToDec(strSeedPair)
-                            ReplaceNoMathConstant(strSeedPair)
+                            strParam = strParam.Replace(",", " , ")       'check for ","
+                            strParam = strParam.Replace("  ", " ")        'check for longer space
+                            LineConvertHexToDec(strParam)
+                            ReplaceNoMathConstant(strParam)
                             ' An undeclared name aborts the script before anything is sent.
-                            If Not UpdateFormulaStr(strSeedPair) Then
-                                strTextLine = " Err: [?? " + strSeedPair + "] Undeclare Variable name found!  找到未声明的变量名称!"
+                            If Not UpdateFormulaStr(strParam) Then
+                                strTextLine = " Err: [?? " + strParam + "] Undeclare Variable name found!  找到未声明的变量名称!"
                                 DisplayStr(strTextLine)
                                 'Abort operation since a Undeclare Variable name was found
                                 boScriptActive = False
                                 Exit Do
                             Else
-                                If Not PrepareTxString(strSeedPair) Then
+                                If Not PrepareTxString(strParam) Then
                                     'Connot translate No format byte like "(?)".
                                     strTextLine &= vbCrLf & "...Abort Scripting Operation! 运作停止!"
                                     DisplayStr(strTextLine & vbCrLf)
@@ -368,12 +368,12 @@ Partial Public Class Form1
                                     strTextLine = strTextLine.Replace(") ", ")")
                                     'Display the UDS Command to send
                                     tmpStr = tmpStr & ": " & strTextLine
-                                    UDS_vSendCmdByDirectString(tmpStr, strSeedPair)
+                                    UDS_vSendCmdByDirectString(tmpStr, strParam)
                                     tmpStr = ""
                                 End If
                             End If
                     End Select
-                ElseIf strSeedPair = "RX" Then
+                ElseIf strParam = "RX" Then
                     'Second parameter is RX, expecting reply data
                     'Received Strings for CAN Tool, compare the reply data string
                     tmpStr = Mid$(arr(0), 3, Len(arr(0)) - 2)
@@ -383,22 +383,22 @@ Partial Public Class Form1
                     Select Case tmpStr
                         Case "VERIFYREPLYDATA"
                             'Compare the last ECU reply data string with the expected data string
-                            strSeedPair = Trim(Replace(TxReplyStrLast, "Ack >>", ""))
+                            strParam = Trim(Replace(TxReplyStrLast, "Ack >>", ""))
                             'Extract the string for ":" to the end of line. This contains the expected reply data
-                            strSeedPairLast = arr(1)
-                            strSeedPairLast = strSeedPairLast.Replace(",", " , ")       'check for ","
-                            strSeedPairLast = strSeedPairLast.Replace("  ", " ")        'check for longer space
-                            LineConvertHexToDec(strSeedPairLast)
-                            ReplaceNoMathConstant(strSeedPairLast)
-                            If Not UpdateFormulaStr(strSeedPairLast) Then
+                            strParamValue = arr(1)
+                            strParamValue = strParamValue.Replace(",", " , ")       'check for ","
+                            strParamValue = strParamValue.Replace("  ", " ")        'check for longer space
+                            LineConvertHexToDec(strParamValue)
+                            ReplaceNoMathConstant(strParamValue)
+                            If Not UpdateFormulaStr(strParamValue) Then
                                 ' The line contains some formula and Constants, try to update it
-                                strTextLine = " Err: [?? " + strSeedPairLast + "] Undeclare Variable name found!  找到未声明的变量名称!"
+                                strTextLine = " Err: [?? " + strParamValue + "] Undeclare Variable name found!  找到未声明的变量名称!"
                                 DisplayStr(strTextLine)
                                 'Abort operation since a Undeclare Variable name was found
                                 boScriptActive = False
                                 Exit Do
                             Else
-                                If Not PrepareTxString(strSeedPairLast) Then
+                                If Not PrepareTxString(strParamValue) Then
                                     'Connot translate No standard format byte "uN" or "uN-v" is found
                                     strTextLine &= vbCrLf & "...Abort Scripting Operation! 运作停止!"
                                     DisplayStr(strTextLine & vbCrLf)
@@ -419,10 +419,10 @@ Partial Public Class Form1
                             intPosition = InStr(strTextLine, ":")
                             If intPosition <> 0 Then
                                 'Keep the Command Text up to the ":" colon symbol and append the updated data string
-                                strTextLine = Mid$(strTextLine, 1, intPosition) & Space(1) & strSeedPairLast
+                                strTextLine = Mid$(strTextLine, 1, intPosition) & Space(1) & strParamValue
                             End If
                             strTextLine &= vbCrLf
-                            If VerifyReply(strSeedPairLast, strSeedPair) Then
+                            If VerifyReply(strParamValue, strParam) Then
                                 'The Reply Data = Expected Data
                                 'Script will still continue to execution
                                 ReplyDataMatchCount = ReplyDataMatchCount + 1
@@ -476,20 +476,20 @@ Partial Public Class Form1
                     intPosition = InStr(strCmdTemp, "=")
                     If intPosition = 0 Then
                         ' No "=" is found
-                        strSeedPairLast = ""
+                        strParamValue = ""
                     Else
-                        strSeedPair = Trim(Mid$(strCmdTemp, 1, intPosition - 1))
-                        strSeedPairLast = UCase(strSeedPair)
+                        strParam = Trim(Mid$(strCmdTemp, 1, intPosition - 1))
+                        strParamValue = UCase(strParam)
                     End If
-                    Select Case strSeedPairLast
+                    Select Case strParamValue
                         Case "VARIABLE"         'Define Available User function calls
                             j = UBound(ScriptDataName)
-                            strSeedPairLast = Replace(strCmdTemp, "=", "")
+                            strParamValue = Replace(strCmdTemp, "=", "")
                             ' Every "=" and the keyword text are removed. Example: "Variable =
                             ' v_a, v_b" leaves "v_a, v_b".
-                            strSeedPairLast = Trim(Replace(strSeedPairLast, strSeedPair, ""))
+                            strParamValue = Trim(Replace(strParamValue, strParam, ""))
                             ' Divides text in command line using the "," symbol
-                            strVariableList = strSeedPairLast.Split(",")
+                            strVariableList = strParamValue.Split(",")
                             intDataValueCount = UBound(strVariableList)
                             'Find unused variable name location
                             For intCr = 0 To j
@@ -537,10 +537,10 @@ Partial Public Class Form1
                             DisplayStr(strTextLine)
                         Case "CONSTANT"
                             j = UBound(ScriptConstantName)
-                            strSeedPairLast = Replace(strCmdTemp, "=", "")
-                            strSeedPairLast = Trim(Replace(strSeedPairLast, strSeedPair, ""))
+                            strParamValue = Replace(strCmdTemp, "=", "")
+                            strParamValue = Trim(Replace(strParamValue, strParam, ""))
                             ' The prefix test covers the whole remainder, such as "c_max EQU 16".
-                            If Not (UCase(Mid$(strSeedPairLast, 1, 2))) = "C_" Then
+                            If Not (UCase(Mid$(strParamValue, 1, 2))) = "C_" Then
                                 strTextLine = vbCrLf & "...Warning 警报: Constant name must start with [c_] 常数名称必须以 [c_] 开头 >> " + Trim(TextFileLine(m))
                                 DisplayStr(strTextLine & vbCrLf)
                                 boScriptActive = False
@@ -549,8 +549,8 @@ Partial Public Class Form1
                             ' The trailing space lets " EQU " match a line that ends in EQU, so a
                             ' missing value reaches the specific message below instead of the
                             ' syntax error.
-                            strSeedPairLast = strSeedPairLast + " "
-                            strTextLine = UCase(strSeedPairLast)
+                            strParamValue = strParamValue + " "
+                            strTextLine = UCase(strParamValue)
                             p = InStr(strTextLine, " EQU ")
                             If p = 0 Then
                                 strTextLine = vbCrLf & "...Warning 警报: Syntax Error 語法錯誤 >> " + Trim(TextFileLine(m))
@@ -563,11 +563,11 @@ Partial Public Class Form1
                                 If ScriptConstantName(intCr) = "" Then Exit For
                             Next
                             ' UCase keeps the length here, so p found in the upper-case copy also
-                            ' indexes strSeedPairLast. Example: "c_max EQU 16 " gives p = 6, the
+                            ' indexes strParamValue. Example: "c_max EQU 16 " gives p = 6, the
                             ' name "c_max" from the first 5 characters and the value "16" from
                             ' position 11, past the 5 characters of " EQU ".
-                            strTextLine = Trim(Mid$(strSeedPairLast, 1, p - 1))        'Get the constant Name
-                            strResult = Trim(Mid$(strSeedPairLast, p + 5))        'Get the constant Value
+                            strTextLine = Trim(Mid$(strParamValue, 1, p - 1))        'Get the constant Name
+                            strResult = Trim(Mid$(strParamValue, p + 5))        'Get the constant Value
                             If strResult = "" Then
                                 strTextLine = vbCrLf & "...Warning 警报: Missing assignment Value 缺少分配值 >> " + Trim(TextFileLine(m))
                                 DisplayStr(strTextLine & vbCrLf)
@@ -595,16 +595,16 @@ Partial Public Class Form1
                             DisplayStr(strTextLine)
                         Case "ECUADDRESS"
                             j = UBound(ScriptECUAddrName)
-                            strSeedPairLast = Replace(strCmdTemp, "=", "")
-                            strSeedPairLast = Trim(Replace(strSeedPairLast, strSeedPair, ""))
-                            If Not (UCase(Mid$(strSeedPairLast, 1, 2))) = "A_" Then
+                            strParamValue = Replace(strCmdTemp, "=", "")
+                            strParamValue = Trim(Replace(strParamValue, strParam, ""))
+                            If Not (UCase(Mid$(strParamValue, 1, 2))) = "A_" Then
                                 strTextLine = vbCrLf & "...Warning 警报: ECU Memory Address name must start with [a_] ECU内存地址名称必须以 [a_] 开头 >> " + Trim(TextFileLine(m))
                                 DisplayStr(strTextLine & vbCrLf)
                                 boScriptActive = False
                                 Exit Do
                             End If
-                            strSeedPairLast = strSeedPairLast + " "
-                            strTextLine = UCase(strSeedPairLast)
+                            strParamValue = strParamValue + " "
+                            strTextLine = UCase(strParamValue)
                             p = InStr(strTextLine, " EQU ")
                             If p = 0 Then
                                 strTextLine = vbCrLf & "...Warning 警报: Syntax Error 語法錯誤 >> " + Trim(TextFileLine(m))
@@ -616,8 +616,8 @@ Partial Public Class Form1
                             For intCr = 0 To j
                                 If ScriptECUAddrName(intCr) = "" Then Exit For
                             Next
-                            strTextLine = Trim(Mid$(strSeedPairLast, 1, p - 1))        'Get the address Name
-                            strResult = Trim(Mid$(strSeedPairLast, p + 5))        'Get the address Value
+                            strTextLine = Trim(Mid$(strParamValue, 1, p - 1))        'Get the address Name
+                            strResult = Trim(Mid$(strParamValue, p + 5))        'Get the address Value
                             If strResult = "" Then
                                 strTextLine = vbCrLf & "...Warning 警报: Missing assignment Value 缺少分配值 >> " + Trim(TextFileLine(m))
                                 DisplayStr(strTextLine & vbCrLf)
@@ -661,18 +661,18 @@ Partial Public Class Form1
                         Case "PAUSE"
                             ' The value shown is the one waited for, after GetPauseTime resolves
                             ' the argument.
-                            strSeedPair = CStr(GetPauseTime(arr(1)))
-                            strTextLine = "..." + arr(0) + ": " + strSeedPair + "ms"
+                            strParam = CStr(GetPauseTime(arr(1)))
+                            strTextLine = "..." + arr(0) + ": " + strParam + "ms"
                             DisplayStr(strTextLine)
-                            UDS_vPauseWait_ms(Convert.ToInt32(strSeedPair))
+                            UDS_vPauseWait_ms(Convert.ToInt32(strParam))
                         Case "REPEAT"
                             'this line is to set the no. of times a group of instruction will be repeated
-                            strSeedPair = arr(1)
+                            strParam = arr(1)
                             ' The result of UpdateFormulaStr is not checked here; only the
                             ' IsNumeric test below decides whether the value is usable.
-                            UpdateFormulaStr(strSeedPair)
-                            UpdateOperandValue(strSeedPair)
-                            If Not IsNumeric(strSeedPair) Then
+                            UpdateFormulaStr(strParam)
+                            UpdateOperandValue(strParam)
+                            If Not IsNumeric(strParam) Then
                                 'Repeat value cannot be converted into a number
                                 strTextLine = "...Err: Repeat Value is not a number 重复值不是数字!"
                                 DisplayStr(strTextLine)
@@ -684,7 +684,7 @@ Partial Public Class Form1
                                 'Increment and save the repeat-loop cycle no.
                                 intRepeatLoopCycleCount += 1
                                 'get the repeat condition value and save it.
-                                intCr = Convert.ToInt32(strSeedPair)
+                                intCr = Convert.ToInt32(strParam)
                                 'Note: if intCr =zero then loop does not end
                                 intCndtnLoopLimitCount(intRepeatLoopCycleCount) = intCr
                                 'Begin the repeat loop condition counter
@@ -785,45 +785,45 @@ Partial Public Class Form1
                             End If
                             ' Only the text between the first and second "=" is taken as the
                             ' value. Names and values are upper case because arr(1) is.
-                            strSeedPair = Trim(strTextLine.Split("=")(0))
-                            strSeedPairLast = Trim(strTextLine.Split("=")(1))
-                            strSeedPair = strSeedPair.Replace("NEGATIVERESPONSE", "NAK")
-                            Select Case strSeedPair
+                            strParam = Trim(strTextLine.Split("=")(0))
+                            strParamValue = Trim(strTextLine.Split("=")(1))
+                            strParam = strParam.Replace("NEGATIVERESPONSE", "NAK")
+                            Select Case strParam
                                 'Set filter condition to stop or continue
                                 Case "NAK"
-                                    If strSeedPairLast = "STOP" Then
+                                    If strParamValue = "STOP" Then
                                         ' True means stop on a Nak; the check runs after each
                                         ' line.
                                         boStopOnNegativeResponse = True
                                         strTextLine = "...Scripting operation will stop on Negative Message Response 脚本操作将在负面消息响应时停止"
                                         DisplayStr(strTextLine)
-                                    ElseIf strSeedPairLast = "CONTINUE" Or strSeedPairLast = "CONT" Then
+                                    ElseIf strParamValue = "CONTINUE" Or strParamValue = "CONT" Then
                                         boStopOnNegativeResponse = False
                                         strTextLine = "...Scripting operation will continue on Negative Message Response 负面消息响应时将继续执行脚本操作"
                                         DisplayStr(strTextLine)
                                     Else
-                                        strTextLine = "  ?? " + strSeedPair + "-> Unknown Condition definition 未知的条件定义"
+                                        strTextLine = "  ?? " + strParam + "-> Unknown Condition definition 未知的条件定义"
                                         DisplayStr(strTextLine & vbCrLf)
                                         boScriptActive = False
                                         Exit Do
                                     End If
                                 Case "REPLYDATANOTMATCH"
-                                    If strSeedPairLast = "STOP" Then
+                                    If strParamValue = "STOP" Then
                                         boStopOnUnmatchVerify = True
                                         strTextLine = "...Scripting operation will stop on Unmatch Message Response 脚本操作将在不匹配消息响应时停止"
                                         DisplayStr(strTextLine)
-                                    ElseIf strSeedPairLast = "CONTINUE" Or strSeedPairLast = "CONT" Then
+                                    ElseIf strParamValue = "CONTINUE" Or strParamValue = "CONT" Then
                                         boStopOnUnmatchVerify = False
                                         strTextLine = "...Scripting operation will continue on Unmatch Message Response 在不匹配的消息响应中，脚本操作将继续"
                                         DisplayStr(strTextLine)
                                     Else
-                                        strTextLine = "  ?? " + strSeedPair + "-> Unknown Condition definition 未知的条件定义"
+                                        strTextLine = "  ?? " + strParam + "-> Unknown Condition definition 未知的条件定义"
                                         DisplayStr(strTextLine & vbCrLf)
                                         boScriptActive = False
                                         Exit Do
                                     End If
                                 Case Else
-                                    strTextLine = "  ?? " + strSeedPair + "-> Unknown Statement 未知的陈述"
+                                    strTextLine = "  ?? " + strParam + "-> Unknown Statement 未知的陈述"
                                     DisplayStr(strTextLine & vbCrLf)
                                     boScriptActive = False
                                     Exit Do
@@ -892,14 +892,14 @@ Partial Public Class Form1
                                 ' "CMDSTRTX=ON" splits into "CMDSTRTX", "ON ", " ", " " and "",
                                 ' and trimming gives "ON".
                                 strShowParts = (strTextLine + " = = =").Split("=")
-                                strSeedPair = Trim(strShowParts(0))
-                                strSeedPairLast = Trim(strShowParts(1))
-                                strSeedPair = strSeedPair.Replace("COMMANDSTRINGALL", "CMDSTRALL")
-                                strSeedPair = strSeedPair.Replace("COMMANDSTRINGTX", "CMDSTRTX")
-                                strSeedPair = strSeedPair.Replace("COMMANDSTRINGRX", "CMDSTRRX")
-                                Select Case strSeedPair
+                                strParam = Trim(strShowParts(0))
+                                strParamValue = Trim(strShowParts(1))
+                                strParam = strParam.Replace("COMMANDSTRINGALL", "CMDSTRALL")
+                                strParam = strParam.Replace("COMMANDSTRINGTX", "CMDSTRTX")
+                                strParam = strParam.Replace("COMMANDSTRINGRX", "CMDSTRRX")
+                                Select Case strParam
                                     Case "CMDSTRALL"
-                                        If strSeedPairLast = "ON" Then
+                                        If strParamValue = "ON" Then
                                             ' CMDSTRALL overrides the Tx and Rx flags in the echo
                                             ' test, so switching it on or off also clears them.
                                             boShowCommandStrAll = True
@@ -907,44 +907,44 @@ Partial Public Class Form1
                                             boShowCommandStrRx = False
                                             strTextLine = "...Activated the Display for all command String 激活显示所有命令字符串"
                                             DisplayStr(strTextLine)
-                                        ElseIf strSeedPairLast = "OFF" Then
+                                        ElseIf strParamValue = "OFF" Then
                                             boShowCommandStrAll = False
                                             boShowCommandStrTx = False
                                             boShowCommandStrRx = False
                                             strTextLine = "...Deactivated the Display for all command String 停止显示所有命令字符串"
                                             DisplayStr(strTextLine)
                                         Else
-                                            strTextLine = "  ?? " + strSeedPair + "-> Unknown Condition definition 未知的条件定义"
+                                            strTextLine = "  ?? " + strParam + "-> Unknown Condition definition 未知的条件定义"
                                             DisplayStr(strTextLine & vbCrLf)
                                             boScriptActive = False
                                             Exit Do
                                         End If
                                     Case "CMDSTRTX"
-                                        If strSeedPairLast = "ON" Then
+                                        If strParamValue = "ON" Then
                                             boShowCommandStrTx = True
                                             strTextLine = "...Activated the Display for all Tx command String 激活显示所有发出的命令字符串"
                                             DisplayStr(strTextLine)
-                                        ElseIf strSeedPairLast = "OFF" Then
+                                        ElseIf strParamValue = "OFF" Then
                                             boShowCommandStrTx = False
                                             strTextLine = "...Deactivated the Display for all Tx command String 停止显示所有发出的命令字符串"
                                             DisplayStr(strTextLine)
                                         Else
-                                            strTextLine = "  ?? " + strSeedPair + "-> Unknown Condition definition 未知的条件定义"
+                                            strTextLine = "  ?? " + strParam + "-> Unknown Condition definition 未知的条件定义"
                                             DisplayStr(strTextLine & vbCrLf)
                                             boScriptActive = False
                                             Exit Do
                                         End If
                                     Case "CMDSTRRX"
-                                        If strSeedPairLast = "ON" Then
+                                        If strParamValue = "ON" Then
                                             boShowCommandStrRx = True
                                             strTextLine = "...Activated the Display for all Rx command String 激活显示所有接收的命令字符串"
                                             DisplayStr(strTextLine)
-                                        ElseIf strSeedPairLast = "OFF" Then
+                                        ElseIf strParamValue = "OFF" Then
                                             boShowCommandStrRx = False
                                             strTextLine = "...Deactivated the Display for all Rx command String 停止显示所有接收的命令字符串"
                                             DisplayStr(strTextLine)
                                         Else
-                                            strTextLine = "  ?? " + strSeedPair + "-> Unknown Condition definition 未知的条件定义"
+                                            strTextLine = "  ?? " + strParam + "-> Unknown Condition definition 未知的条件定义"
                                             DisplayStr(strTextLine & vbCrLf)
                                             boScriptActive = False
                                             Exit Do
@@ -953,31 +953,31 @@ Partial Public Class Form1
                                         'Print a bracketed text line
                                         'Break the line into Header, keyword and values
                                         intPosition = InStr(strCmdTemp, "=")
-                                        strSeedPairLast = Trim(Mid$(strCmdTemp, intPosition + 1))
+                                        strParamValue = Trim(Mid$(strCmdTemp, intPosition + 1))
                                         '
-                                        intPosition = InStr(strSeedPairLast, "=")
+                                        intPosition = InStr(strParamValue, "=")
                                         If intPosition = 0 Then
                                             strTextLine = "  ?? " + strCmdTemp + "-> Unknown Condition definition 未知的条件定义"
                                             DisplayStr(strTextLine & vbCrLf)
                                             boScriptActive = False
                                             Exit Do
                                         End If
-                                        strTextLine = "..." + Trim(Mid$(strSeedPairLast, 1, intPosition - 1)) + ": "
+                                        strTextLine = "..." + Trim(Mid$(strParamValue, 1, intPosition - 1)) + ": "
                                         'Get the data translate keywords following the 2nd "=" symbol
-                                        ' ==> strSeedPair
-                                        strSeedPair = Trim(Mid$(strSeedPairLast, intPosition + 1))
+                                        ' ==> strParam
+                                        strParam = Trim(Mid$(strParamValue, intPosition + 1))
                                         'Obtain the reply string without any Ack. -> this is the Reply data string in FIFO byte array
                                         ' ==> strTemp
                                         strTemp = Trim(Replace(TxReplyStrLast, "Ack >>", ""))
                                         ' This translates the last stored reply. DoTranslateRxData
                                         ' separates fields with "#$%", which are shown here as
                                         ' spaces and written to the log file as commas.
-                                        strResult = DoTranslateRxData(strTemp, strSeedPair)
+                                        strResult = DoTranslateRxData(strTemp, strParam)
                                         strResult = strResult.Replace("#$%", " ")
                                         strTextLine &= strResult
                                         DisplayStr(strTextLine)
                                     Case Else
-                                        strTextLine = "  ?? " + strSeedPair + "-> Unknown Statement 未知的陈述"
+                                        strTextLine = "  ?? " + strParam + "-> Unknown Statement 未知的陈述"
                                         DisplayStr(strTextLine & vbCrLf)
                                         boScriptActive = False
                                         Exit Do
@@ -994,7 +994,7 @@ Partial Public Class Form1
                                 strTextLine = arr(1)
                             Else
                                 strTextLine = Trim(Mid$(arr(1), 1, intPosition - 1))
-                                strSeedPair = Trim(Mid$(arr(1), intPosition + 1))
+                                strParam = Trim(Mid$(arr(1), intPosition + 1))
                             End If
                             Select Case strTextLine
                                 Case "OPENLOGFILE"
@@ -1006,9 +1006,9 @@ Partial Public Class Form1
                                     If intPosition = 0 Then
                                         boDataSeparatorIsTab = False
                                     Else
-                                        strSeedPairLast = UCase(Trim(Mid$(strCmdTemp, intPosition + 1)))
-                                        strSeedPairLast = strSeedPairLast.Replace(" ", "")    'Strip away all space char
-                                        If strSeedPairLast = "USETABFORDATASEPARATOR" Or strSeedPairLast = "DATASEPARATOR=TAB" Then
+                                        strParamValue = UCase(Trim(Mid$(strCmdTemp, intPosition + 1)))
+                                        strParamValue = strParamValue.Replace(" ", "")    'Strip away all space char
+                                        If strParamValue = "USETABFORDATASEPARATOR" Or strParamValue = "DATASEPARATOR=TAB" Then
                                             boDataSeparatorIsTab = True
                                         Else
                                             boDataSeparatorIsTab = False
@@ -1028,7 +1028,7 @@ Partial Public Class Form1
                                         DisplayStr(strTextLine)
                                     Else
                                         boScriptFileSaveReady = False
-                                        strTextLine = "  ?? " + strSeedPair + "-> No Output file created for Scripting Data  没有为脚本数据创建输出文件"
+                                        strTextLine = "  ?? " + strParam + "-> No Output file created for Scripting Data  没有为脚本数据创建输出文件"
                                         DisplayStr(strTextLine & vbCrLf)
                                         boScriptActive = False
                                         Exit Do
@@ -1041,9 +1041,9 @@ Partial Public Class Form1
                                         boScriptActive = False
                                         Exit Do
                                     End If
-                                    strSeedPairLast = UCase(Trim(Mid$(strCmdTemp, intPosition + 1)))
+                                    strParamValue = UCase(Trim(Mid$(strCmdTemp, intPosition + 1)))
                                     ' Any value other than TAB selects commas.
-                                    If strSeedPairLast = "TAB" Then
+                                    If strParamValue = "TAB" Then
                                         boDataSeparatorIsTab = True
                                     Else
                                         boDataSeparatorIsTab = False
@@ -1063,34 +1063,34 @@ Partial Public Class Form1
                                         boScriptActive = False
                                         Exit Do
                                     End If
-                                    strSeedPairLast = Trim(Mid$(strCmdTemp, intPosition + 1))  'Get the rest of the string after "="
+                                    strParamValue = Trim(Mid$(strCmdTemp, intPosition + 1))  'Get the rest of the string after "="
                                     ' Each write opens, appends and closes the file, so lines
                                     ' written so far are on disk even if the script later aborts.
                                     FileSaveWriterOpen = File.AppendText(ScriptFileSaveName)
-                                    FileSaveWriterOpen.Write(strSeedPairLast & vbCrLf)
+                                    FileSaveWriterOpen.Write(strParamValue & vbCrLf)
                                     FileSaveWriterOpen.Close()  'close the file after writing info it
                                 Case "RXDATA"
                                     'Translate the Rx data into a line and save it in the file
                                     If boScriptFileSaveReady Then
                                         'Break the line into Header, keyword and values
                                         intPosition = InStr(strCmdTemp, "=")
-                                        strSeedPairLast = Trim(Mid$(strCmdTemp, intPosition + 1))
+                                        strParamValue = Trim(Mid$(strCmdTemp, intPosition + 1))
                                         '
-                                        intPosition = InStr(strSeedPairLast, "=")
+                                        intPosition = InStr(strParamValue, "=")
                                         If intPosition = 0 Then
                                             strTextLine = "  ?? " + strCmdTemp + "-> Unknown Condition definition 未知的条件定义"
                                             DisplayStr(strTextLine & vbCrLf)
                                             boScriptActive = False
                                             Exit Do
                                         End If
-                                        strTextLine = Trim(Mid$(strSeedPairLast, 1, intPosition - 1)) + ", "
+                                        strTextLine = Trim(Mid$(strParamValue, 1, intPosition - 1)) + ", "
                                         'Get the data translate keywords following the 2nd "=" symbol
-                                        ' ==> strSeedPair
-                                        strSeedPair = Trim(Mid$(strSeedPairLast, intPosition + 1))
+                                        ' ==> strParam
+                                        strParam = Trim(Mid$(strParamValue, intPosition + 1))
                                         'Obtain the reply string without any Ack. -> this is the Reply data string in FIFO byte array
                                         ' ==> strTemp
                                         strTemp = Trim(Replace(TxReplyStrLast, "Ack >>", ""))
-                                        strResult = DoTranslateRxData(strTemp, strSeedPair)
+                                        strResult = DoTranslateRxData(strTemp, strParam)
                                         strResult = strResult.Replace("#$%", ",")
                                         strTextLine &= strResult
                                         ' Get the time stamp for the data row to save
