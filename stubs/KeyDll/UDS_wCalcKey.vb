@@ -1,5 +1,5 @@
 ' Stand-in for the customer's seed-to-key library, as Class_CalcKey.vb (CalcKey_boLoadDLL, KeyReturned,
-' CalcKey_vGetKeyWithEvent) and Form1.14.vb (LoadDLLKeyFile) use it: assembly version 5.0.0.0, public type
+' CalcKey_vGetKeyWithEvent) and Form1.KeyDllAndHexFiles.vb (LoadDLLKeyFile) use it: assembly version 5.0.0.0, public type
 ' UDS.UDS_wCalcKey with a parameterless constructor, event keyObtained (System.EventHandler) and
 ' GetKey(type, seed0..seed7) with nine Byte parameters. GetKey raises keyObtained at once with KeyEventArgs, whose
 ' properties ByteLen and b0..b7 the caller reads late bound. The key comes from KeyRule.vb (4 bytes, from the
