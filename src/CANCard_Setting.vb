@@ -60,7 +60,7 @@ Public Class CANCard_Setting
         End If
     End Sub
 
-    Private Sub Dialog1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub CANCard_Setting_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         btn_hardwareScan_Click(sender, e)
         Form1.TSSL_Status.Text = "Connection status : Offline"
 

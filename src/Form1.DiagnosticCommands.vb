@@ -444,7 +444,7 @@ Partial Public Class Form1
     Private Sub Menu_Exit_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Menu_Exit.Click
         Me.Close()
     End Sub
-    Private Sub Menu_About_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Menu_Help.Click
+    Private Sub Menu_Help_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Menu_Help.Click
 
     End Sub
 

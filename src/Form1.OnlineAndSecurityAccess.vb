@@ -197,7 +197,7 @@ err:    TB_TesterTxIDAlt.Text = "0000"
         End If
     End Sub
 
-    Private Sub MenuItem2_Click(sender As Object, e As EventArgs) Handles OnlineToolStripMenuItem.Click
+    Private Sub OnlineToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles OnlineToolStripMenuItem.Click
         ' The menu text itself holds the online/offline state, so the compare must match the
         ' captions set below exactly.
         If Me.OnlineToolStripMenuItem.Text.Equals("Online 在线") = True Then

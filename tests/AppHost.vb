@@ -114,7 +114,7 @@ Public Class AppHost
     End Function
 
     ''' <summary>
-    ''' Goes online the way MenuItem2_Click does once Check_Device has passed, through the program's
+    ''' Goes online the way OnlineToolStripMenuItem_Click does once Check_Device has passed, through the program's
     ''' own members: the check itself refuses the stand-in device and stays in force.
     ''' </summary>
     Public Sub GoOnline()
