@@ -20,7 +20,7 @@ Public Class Class_CalcKey
 
         Dim sVersion As String = "5.0.0.0"
 
-        Dim oType As Type = Nothing : Dim oEv As EventInfo : Dim boResut As Boolean = False
+        Dim oType As Type = Nothing : Dim oEv As EventInfo : Dim boResult As Boolean = False
         Try
             goAssembly = [Assembly].LoadFrom(sFileName)
             Dim sVers As String = goAssembly.GetName().Version.ToString
@@ -39,7 +39,7 @@ Public Class Class_CalcKey
                             ' If the type has no GetKey method, gm stays Nothing, so later key
                             ' requests do nothing and return an empty string.
                             gm = oType.GetMethod("GetKey")
-                            boResut = True
+                            boResult = True
                         Else
                             Throw New Exception("Failed to call DLL function")
                         End If
@@ -62,7 +62,7 @@ Public Class Class_CalcKey
             gm = Nothing
             goObject = Nothing
         End Try
-        Return boResut
+        Return boResult
     End Function
 
     Public Sub KeyReturned _
@@ -127,7 +127,7 @@ Public Class Class_CalcKey
         End Try
     End Sub
 
-    Public Function CalcKey_vInitiateKeyRequest _
+    Public Function CalcKey_sInitiateKeyRequest _
     (ByVal bType As Byte, ByVal bSeed0 As Byte, ByVal bSeed1 As Byte, ByVal bSeed2 As Byte, ByVal bSeed3 As Byte, ByVal bSeed4 As Byte, ByVal bSeed5 As Byte, ByVal bSeed6 As Byte, ByVal bSeed7 As Byte) As String
 
         Dim ms As Long
@@ -142,14 +142,14 @@ Public Class Class_CalcKey
         Call CalcKey_vGetKeyWithEvent _
        (bType, bSeed0, bSeed1, bSeed2, bSeed3, bSeed4, bSeed5, bSeed6, bSeed7)
 
-        Dim boFinished As Boolean = True
-        Do While boFinished
+        Dim boWaiting As Boolean = True
+        Do While boWaiting
             If CalcKey_sResultKey <> "" Then
-                boFinished = False
+                boWaiting = False
             End If
 
             If GetTickCount() > ms Then
-                boFinished = False
+                boWaiting = False
             End If
         Loop
 

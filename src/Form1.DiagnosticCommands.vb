@@ -422,11 +422,11 @@ Partial Public Class Form1
     End Sub
 
     Public Sub DLLKeyTest32()
-        Dim seedtypestr As Byte
+        Dim bSeedType As Byte
         Dim seedstr As String
 
         'This one is to generate the Cyclic Key after the vehicle is granted security access with the summer key
-        seedtypestr = CByte("&H" + Trim(CStr(comboSeedType.SelectedItem)))
+        bSeedType = CByte("&H" + Trim(CStr(comboSeedType.SelectedItem)))
         If txtSeed.Text = "" Then
             seedstr = "1234567890ABCDEF"                                        ' Set up is to generate seed for cyclic key
         Else
@@ -574,7 +574,7 @@ Partial Public Class Form1
     Private Sub BTN_Save_Mess1_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles BTN_Save_Mess1.Click
         Dim oSaveFileDialog As New SaveFileDialog()
         Dim Myfilestream As FileStream
-        Dim sFileName As String
+        Dim sFileText As String
         Dim iModelLine As Integer
         Dim MyStreamWriter As StreamWriter 'The writer that we will use to write data to our file
 
@@ -582,19 +582,19 @@ Partial Public Class Form1
         oSaveFileDialog.Filter = "Text File (*.*)|*.txt|All Files (*.*)|*.*"
         oSaveFileDialog.InitialDirectory = InitFileSaveDirectory
         If (oSaveFileDialog.ShowDialog() = System.Windows.Forms.DialogResult.OK And oSaveFileDialog.FileName.Length > 0) Then
-            sFileName = ""
-            sFileName = sFileName & "OBRETIX UDS Diagnostic Tool Version " & AboutBox1.Get_Version_Number() & vbCrLf
+            sFileText = ""
+            sFileText = sFileText & "OBRETIX UDS Diagnostic Tool Version " & AboutBox1.Get_Version_Number() & vbCrLf
             ' Day, month, hour and minute are not zero-padded, so 9:05 is written "9:5".
-            sFileName = sFileName & "Date: " & Date.Today.Day.ToString & "-" & Date.Today.Month.ToString & "-" & Date.Today.Year.ToString & "  Time: " & Date.Now.Hour.ToString & ":" & Date.Now.Minute.ToString & vbCrLf
+            sFileText = sFileText & "Date: " & Date.Today.Day.ToString & "-" & Date.Today.Month.ToString & "-" & Date.Today.Year.ToString & "  Time: " & Date.Now.Hour.ToString & ":" & Date.Now.Minute.ToString & vbCrLf
             If Not data_layer Is Nothing Then
-                sFileName = sFileName & "Project: " & data_layer.Get_Project_Title & vbCrLf
-                sFileName = sFileName & "-------------------------------------------------------------------------------------------------------------------" & vbCrLf
+                sFileText = sFileText & "Project: " & data_layer.Get_Project_Title & vbCrLf
+                sFileText = sFileText & "-------------------------------------------------------------------------------------------------------------------" & vbCrLf
             End If
             For iModelLine = 0 To RichTextBox_Result.Lines.Length - 1
-                sFileName = sFileName & RichTextBox_Result.Lines(iModelLine) & vbCrLf
+                sFileText = sFileText & RichTextBox_Result.Lines(iModelLine) & vbCrLf
             Next
             MyStreamWriter = New StreamWriter(oSaveFileDialog.FileName)
-            MyStreamWriter.Write(sFileName)
+            MyStreamWriter.Write(sFileText)
             MyStreamWriter.Close()
             ' Keeps only the folder part. It becomes the next initial directory and is written to
             ' lastsavedirectory_UDS.txt.

@@ -315,7 +315,7 @@ err:    TB_TesterTxIDAlt.Text = "0000"
         ' nVariableSize (15) is the start position of the eighth byte, characters 15 to 16.
         ByteBuf(7) = Val("&H" & Mid(ByteBufStr, nVariableSize, 2))
 
-        ByteBufStr = dllCalcKey.CalcKey_vInitiateKeyRequest(wSeedType,
+        ByteBufStr = dllCalcKey.CalcKey_sInitiateKeyRequest(wSeedType,
                                                             ByteBuf(0), ByteBuf(1), ByteBuf(2), ByteBuf(3),
                                                             ByteBuf(4), ByteBuf(5), ByteBuf(6), ByteBuf(7))
 
