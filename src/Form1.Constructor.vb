@@ -93,12 +93,12 @@ Partial Public Class Form1
         ReplyDataNotMatchCount = 0
         ' The name, value and original-name arrays share one index: 16 slots for data, and 32 each
         ' for constants and ECU addresses.
-        ScriptDataName = New String(15) {}
-        ScriptDataVal = New Integer(15) {}
-        ScriptDataNameOriginal = New String(15) {}
-        ScriptConstantName = New String(31) {}
-        ScriptConstantVal = New Integer(31) {}
-        ScriptConstantNameOriginal = New String(31) {}
+        ScriptDataName = New String(nVariableSize) {}
+        ScriptDataVal = New Integer(nVariableSize) {}
+        ScriptDataNameOriginal = New String(nVariableSize) {}
+        ScriptConstantName = New String(nConstantSize) {}
+        ScriptConstantVal = New Integer(nConstantSize) {}
+        ScriptConstantNameOriginal = New String(nConstantSize) {}
         ScriptECUAddrName = New String(31) {}
         ScriptECUAddrVal = New Integer(31) {}
         ScriptECUAddrNameOriginal = New String(31) {}

@@ -23,6 +23,10 @@ Partial Public Class Form1
     Private mFA_sDialogFilter As String
     Private mFA_sDialogDefaultExt As String
     Private mFA_sDialogDefaultFileName As String
+    ''' <summary>
+    ''' Upper bound of the script variable tables (ScriptDataName, ScriptDataVal and
+    ''' ScriptDataNameOriginal).
+    ''' </summary>
     Private Const nVariableSize As Integer = 15
 
     ''' <summary>
@@ -81,7 +85,7 @@ Partial Public Class Form1
                 ' sends nothing back.
                 frm1_abDirectCmdBuffer(0) = &H2
                 frm1_abDirectCmdBuffer(1) = &H3E
-                frm1_abDirectCmdBuffer(2) = &H80
+                frm1_abDirectCmdBuffer(2) = BITMASK
                 UDS_Diag_Button = True
                 ' Tells RichTextBox_Result_TextChanged to skip one focus grab, so the periodic
                 ' request does not pull focus to the result box.

@@ -38,8 +38,8 @@ Partial Public Class Form1
     Public Form1_u32NewSumCSum As UInt32 'New segment address data CSum
 
     ''' <summary>
-    ''' This is the download command for the automatic transfer of all segments. The manual request,
-    ''' transfer and exit buttons pass 28, 29 and 30.
+    ''' Upper bound of the script constant tables (ScriptConstantName, ScriptConstantVal and
+    ''' ScriptConstantNameOriginal).
     ''' </summary>
     Private Const nConstantSize As Integer = 31
 
@@ -53,7 +53,9 @@ Partial Public Class Form1
         ' copied before the command is set, so the download uses the tab on screen.
         Flash_iAutoXferAllSegmentIdx = 0 'Download to Section 0
         Form1_vCopySelectedTabData(TabControl1.SelectedIndex)
-        Flash_vSetDownloadCmd(nConstantSize)
+        ' 31 is the download command for the automatic transfer of all segments. The manual
+        ' request, transfer and exit buttons pass 28, 29 and 30.
+        Flash_vSetDownloadCmd(31)
     End Sub
 
 

@@ -312,8 +312,7 @@ err:    TB_TesterTxIDAlt.Text = "0000"
         ByteBuf(4) = Val("&H" & Mid(ByteBufStr, 9, 2))
         ByteBuf(5) = Val("&H" & Mid(ByteBufStr, 11, 2))
         ByteBuf(6) = Val("&H" & Mid(ByteBufStr, 13, 2))
-        ' nVariableSize (15) is the start position of the eighth byte, characters 15 to 16.
-        ByteBuf(7) = Val("&H" & Mid(ByteBufStr, nVariableSize, 2))
+        ByteBuf(7) = Val("&H" & Mid(ByteBufStr, 15, 2))
 
         ByteBufStr = dllCalcKey.CalcKey_sInitiateKeyRequest(wSeedType,
                                                             ByteBuf(0), ByteBuf(1), ByteBuf(2), ByteBuf(3),
