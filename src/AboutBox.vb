@@ -40,10 +40,10 @@ Public Class AboutBox
 
         Call ActivateCAN(CInt(Me.Form1.hardwareChannel), -2)
         ean = CType(Get_EAN_Number(CInt(Me.Form1.hardwareChannel)), ULong)
-        sn = CType(Get_Serial_Number(CInt(Me.Form1.hardwareChannel)), Long)
+        sn = Get_Serial_Number(CInt(Me.Form1.hardwareChannel))
 
         ' A zero EAN shows as n/a and is not formatted.
-        If ean.Equals(0UL) Or ean.Equals(Convert.ToUInt64(0)) Then
+        If ean.Equals(0UL) Then
             Me.lb_EAN.Text = "EAN: n/a"
         Else
             Me.lb_EAN.Text = "EAN: " & ean.ToString("X")
@@ -55,7 +55,7 @@ Public Class AboutBox
             Me.lb_EAN.Text = Me.lb_EAN.Text.Insert(19, "-")
         End If
 
-        If sn.Equals(0L) Or sn = 0 Then
+        If sn = 0 Then
             Me.lb_Serial.Text = "CAN device S/N: n/a"
         Else
             Me.lb_Serial.Text = "CAN device S/N: " & sn.ToString()
