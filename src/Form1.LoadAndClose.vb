@@ -36,57 +36,57 @@ Partial Public Class Form1
             Application.DoEvents()
         End If
 
-        Dim fCharactersBinary = New System.IO.FileStream(UDSDatFileName, System.IO.FileMode.Create)
-        Dim fcompFilesW = New System.IO.StreamWriter(fCharactersBinary)
+        Dim fsDatFile = New System.IO.FileStream(UDSDatFileName, System.IO.FileMode.Create)
+        Dim objWriter = New System.IO.StreamWriter(fsDatFile)
 
         ' Each line is "Key: value" and must keep the key spelling that Form1_Load matches in its
         ' Select Case.
-        fcompFilesW.Write("InitFolder: " + InitFileOpenDirectory + ControlChars.CrLf)
-        fcompFilesW.Write("InitFileName: " + InitFileName + ControlChars.CrLf)
-        fcompFilesW.Write("EEFolder: " + EEFileOpenDirectory + ControlChars.CrLf)
-        fcompFilesW.Write("ScriptCmdStrOpenDirectory: " + ScriptCmdStrOpenDirectory + ControlChars.CrLf)
-        fcompFilesW.Write("ScriptCmdStrFileName: " + ScriptCmdStrFileName + ControlChars.CrLf)
+        objWriter.Write("InitFolder: " + InitFileOpenDirectory + ControlChars.CrLf)
+        objWriter.Write("InitFileName: " + InitFileName + ControlChars.CrLf)
+        objWriter.Write("EEFolder: " + EEFileOpenDirectory + ControlChars.CrLf)
+        objWriter.Write("ScriptCmdStrOpenDirectory: " + ScriptCmdStrOpenDirectory + ControlChars.CrLf)
+        objWriter.Write("ScriptCmdStrFileName: " + ScriptCmdStrFileName + ControlChars.CrLf)
 
-        fcompFilesW.Write("Tab0HexFileFolder: " + Form1_abTabLoadAscFileDir(0) + ControlChars.CrLf)
-        fcompFilesW.Write("Tab1HexFileFolder: " + Form1_abTabLoadAscFileDir(1) + ControlChars.CrLf)
-        fcompFilesW.Write("Tab2HexFileFolder: " + Form1_abTabLoadAscFileDir(2) + ControlChars.CrLf)
-        fcompFilesW.Write("Tab3HexFileFolder: " + Form1_abTabLoadAscFileDir(3) + ControlChars.CrLf)
-        fcompFilesW.Write("Tab4HexFileFolder: " + Form1_abTabLoadAscFileDir(4) + ControlChars.CrLf)
-        fcompFilesW.Write("Tab5HexFileFolder: " + Form1_abTabLoadAscFileDir(5) + ControlChars.CrLf)
+        objWriter.Write("Tab0HexFileFolder: " + Form1_abTabLoadAscFileDir(0) + ControlChars.CrLf)
+        objWriter.Write("Tab1HexFileFolder: " + Form1_abTabLoadAscFileDir(1) + ControlChars.CrLf)
+        objWriter.Write("Tab2HexFileFolder: " + Form1_abTabLoadAscFileDir(2) + ControlChars.CrLf)
+        objWriter.Write("Tab3HexFileFolder: " + Form1_abTabLoadAscFileDir(3) + ControlChars.CrLf)
+        objWriter.Write("Tab4HexFileFolder: " + Form1_abTabLoadAscFileDir(4) + ControlChars.CrLf)
+        objWriter.Write("Tab5HexFileFolder: " + Form1_abTabLoadAscFileDir(5) + ControlChars.CrLf)
 
         ' Str puts a leading space before non-negative numbers, and Trim removes it. Example:
         ' Str(3) is " 3", and "3" is saved.
         b = Trim(Str(BaudrateIdx))
-        fcompFilesW.Write("DeviceBaudrateIdx: " + b + ControlChars.CrLf)
+        objWriter.Write("DeviceBaudrateIdx: " + b + ControlChars.CrLf)
 
         b = Trim(Str(SamplingPointIdx))
-        fcompFilesW.Write("DeviceSamplingPointIdx: " + b + ControlChars.CrLf)
+        objWriter.Write("DeviceSamplingPointIdx: " + b + ControlChars.CrLf)
 
         b = Trim(Str(SJWIdx))
-        fcompFilesW.Write("DeviceSJWIdx: " + b + ControlChars.CrLf)
+        objWriter.Write("DeviceSJWIdx: " + b + ControlChars.CrLf)
 
         ' When no key file is set, the line is left out, so loading keeps sDLLKeyFileName empty
         ' instead of reading a blank path.
         If DLLKeyFileName <> "" Then
-            fcompFilesW.Write("DllKeyFile: " + DLLKeyFileName + ControlChars.CrLf)
+            objWriter.Write("DllKeyFile: " + DLLKeyFileName + ControlChars.CrLf)
         End If
 
         If chkAutoGenKey.Checked Then
-            fcompFilesW.Write("AutoKeyGenOpt: True" + ControlChars.CrLf)
+            objWriter.Write("AutoKeyGenOpt: True" + ControlChars.CrLf)
         Else
-            fcompFilesW.Write("AutoKeyGenOpt: False" + ControlChars.CrLf)
+            objWriter.Write("AutoKeyGenOpt: False" + ControlChars.CrLf)
         End If
 
         If OptEraseAllSegment.Checked = True Then
-            fcompFilesW.Write("EraseMemoryOption: All" + ControlChars.CrLf)
+            objWriter.Write("EraseMemoryOption: All" + ControlChars.CrLf)
         Else
-            fcompFilesW.Write("EraseMemoryOption: 1" + ControlChars.CrLf)
+            objWriter.Write("EraseMemoryOption: 1" + ControlChars.CrLf)
         End If
 
-        fcompFilesW.Write("BootloaderCmdSeqFileName: " + Trim(BootloaderCmdSeqFileName) + ControlChars.CrLf)
-        fcompFilesW.Write("ScriptFileSaveName: " + Trim(ScriptFileSaveName) + ControlChars.CrLf)
+        objWriter.Write("BootloaderCmdSeqFileName: " + Trim(BootloaderCmdSeqFileName) + ControlChars.CrLf)
+        objWriter.Write("ScriptFileSaveName: " + Trim(ScriptFileSaveName) + ControlChars.CrLf)
 
-        fcompFilesW.Close()
+        objWriter.Close()
 
     End Sub
 
