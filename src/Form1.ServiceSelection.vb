@@ -29,10 +29,10 @@ Partial Public Class Form1
         Dim kk As Integer
         Dim x As Integer
         Dim ArrayServiceData As Collections.ArrayList
-        Dim jjj As Integer
-        Dim rr As Integer
+        Dim iMsg As Integer
+        Dim iDesc As Integer
 
-        Dim iiii As Integer
+        Dim iService As Integer
 
         ' Reset the UDS diag form
         If ComBox_Service_ID.SelectedIndex = -1 Then
@@ -87,23 +87,23 @@ Partial Public Class Form1
             x = 0
             ' x advances for every entry, so each entry keeps its own byte position; a "%" entry
             ' keeps its "00" until its combo writes the value.
-            For jjj = 0 To ComBox_Service_ID.SelectedItem.DSD_Message.Length - 1
-                If Not ComBox_Service_ID.SelectedItem.DSD_Message(jjj).StartsWith("%") Then
-                    UDS_Diag_Option_Data(x).Text = ComBox_Service_ID.SelectedItem.DSD_Message(jjj)
+            For iMsg = 0 To ComBox_Service_ID.SelectedItem.DSD_Message.Length - 1
+                If Not ComBox_Service_ID.SelectedItem.DSD_Message(iMsg).StartsWith("%") Then
+                    UDS_Diag_Option_Data(x).Text = ComBox_Service_ID.SelectedItem.DSD_Message(iMsg)
                 End If
                 x = x + 1
             Next
 
             ' Fill the label name of each UDS Service ID's byte 
-            For rr = 0 To ComBox_Service_ID.SelectedItem.DSD_Descriptor.Length - 1
+            For iDesc = 0 To ComBox_Service_ID.SelectedItem.DSD_Descriptor.Length - 1
                 ' The label list must hold at least as many entries as the descriptor array.
-                UDS_Diag_Label(rr).Text = ComBox_Service_ID.SelectedItem.DSD_Descriptor(rr)
+                UDS_Diag_Label(iDesc).Text = ComBox_Service_ID.SelectedItem.DSD_Descriptor(iDesc)
             Next
             ' Clear UDS data checkbox and combobox
-            For iiii = 0 To data_layer.Get_Service_Data.Count - 1
+            For iService = 0 To data_layer.Get_Service_Data.Count - 1
                 ' The option list is matched to the service by name; each matching entry clears
                 ' and refills the controls again.
-                If data_layer.Get_Service_Data(iiii).DSD_Name.Equals(ComBox_Service_ID.SelectedItem.DSD_Name.ToString) Then
+                If data_layer.Get_Service_Data(iService).DSD_Name.Equals(ComBox_Service_ID.SelectedItem.DSD_Name.ToString) Then
 
                     ArrayServiceData = New Collections.ArrayList
 
@@ -118,7 +118,7 @@ Partial Public Class Form1
                     Next
 
                     Try
-                        ArrayServiceData = data_layer.Get_Service_Data(iiii).DSD_Options
+                        ArrayServiceData = data_layer.Get_Service_Data(iService).DSD_Options
 
                         For j = 0 To ArrayServiceData.Count - 1
                             ' A true DOD_Type means a drop-down option; otherwise it is a single
