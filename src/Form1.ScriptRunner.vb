@@ -18,25 +18,21 @@ Partial Public Class Form1
         strParamValue = ""
         Dim strFileName, strTextLine As String
         Dim m, n, intCr, intPosition, intOutcome, i, p, q As Integer
-        Dim j, intDataValueCount, tempSeed As Integer
-        Dim boLineAccepted, boHeaderLineFound, boExitLoop, boExitDoEvents As Boolean
-        Dim intBkgColor As Byte
+        Dim j, intDataValueCount As Integer
+        Dim boHeaderLineFound, boExitDoEvents As Boolean
         Dim boTxIDStdAtStart As Boolean
         Dim boDataSeparatorIsTab As Boolean
         '
         'Variables for Repeat-Loop
         Dim boStopOnUnmatchVerify As Boolean
         Dim boStopOnNegativeResponse As Boolean
-        Dim boLogData As Boolean
-        Dim boRepeatLoopFound, boLoopContinue As Boolean
-        Dim boScriptDisplayInitial, boScriptTxDisplayOn, boScriptRxDisplayOn As Boolean
-        Dim intRepeatLoopCycleCount, intRepeatLoopCycleConditionCount As Integer
-        Dim boShowCommandStr As Boolean
-        Dim intLoopCndtnStartLine(), intLoopCndtnCounter(), intLoopCndtnLimitCount() As Integer
-        Dim intScriptCmdMatchCount, intScriptCmdNotMatchCount As Integer
+        Dim boLoopContinue As Boolean
+        Dim boScriptDisplayInitial As Boolean
+        Dim intRepeatLoopCycleCount As Integer
+        Dim intScriptCmdMatchCount As Integer
         Dim intScriptBroadCastTotal, intScriptBroadCastMatch As Integer
         Dim intScriptSeedType As Integer
-        Dim tmpStr, tmpStr2, tmpStr3 As String
+        Dim tmpStr, tmpStr2 As String
         Dim strTemp, strResult As String
         Dim FileSaveWriterOpen As System.IO.StreamWriter
         Dim TextFileLine() As String
@@ -46,7 +42,6 @@ Partial Public Class Form1
         Dim aryScriptDataStr() As Byte
         ReDim aryScriptDataStr(120)
         '
-        Dim boDisplayCommandString As Boolean
         m = 0
         n = 0
         p = 0
@@ -57,9 +52,6 @@ Partial Public Class Form1
         '200 Command lines
         ReDim TextFileLine(200)
         Dim arr(2) As String
-        Dim strDefineType As String
-        Dim strDefineName As String
-        Dim strDefineValue As String
         boStopOnUnmatchVerify = False        'Stop (True) or continue (False) when Reply Data String does not match
         boStopOnNegativeResponse = True                'Stop (True) or continue (False) when Negative Response received
         boExitDoEvents = True                    'Exit setting
