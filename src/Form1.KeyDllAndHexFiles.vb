@@ -289,8 +289,6 @@ Partial Public Class Form1
 
     Private Function IsFileOpen(ByVal file As FileInfo) As Boolean
 
-        Dim Result As Boolean
-
         Dim stream As FileStream = Nothing
         IsFileOpen = False
         Try
@@ -325,7 +323,6 @@ Partial Public Class Form1
         Return errorCode = 32 OrElse errorCode = 33
     End Function
     Private Sub LoadDLLKeyFile(ByVal FN As String)
-        Dim sDLLFN As String
         Dim nPos As Integer
 
         nPos = FN.LastIndexOf(IO.Path.DirectorySeparatorChar)
@@ -486,14 +483,12 @@ Partial Public Class Form1
 
         Form1_abTabLoadAscFileName(0) = HexFN 'Load Combo box - File dropdown list..
 
-        Dim nByte2Write As Integer
         Dim nSegIdx As Integer
         Dim nSegDataSize As Integer
 
         Dim sDisplay As String
 
         Dim nSegStartAddr As Integer
-        Dim nSegEndAddr As Integer
 
         Dim nAddrRangeStart As Integer
         Dim nAddrRangeEnd As Integer
@@ -644,14 +639,12 @@ Partial Public Class Form1
         Form1_abTabLoadAscFileName(1) = HexFN 'Load Combo box - File dropdown list..
 
 
-        Dim nByte2Write As Integer
         Dim nSegIdx As Integer
         Dim nSegDataSize As Integer
 
         Dim sDisplay As String
 
         Dim nSegStartAddr As Integer
-        Dim nSegEndAddr As Integer
 
         Dim nAddrRangeStart As Integer
         Dim nAddrRangeEnd As Integer
@@ -781,14 +774,12 @@ Partial Public Class Form1
         Form1_abTabLoadAscFileName(2) = HexFN 'Load Combo box - File dropdown list..
 
 
-        Dim nByte2Write As Integer
         Dim nSegIdx As Integer
         Dim nSegDataSize As Integer
 
         Dim sDisplay As String
 
         Dim nSegStartAddr As Integer
-        Dim nSegEndAddr As Integer
 
         Dim nAddrRangeStart As Integer
         Dim nAddrRangeEnd As Integer
@@ -920,14 +911,12 @@ Partial Public Class Form1
 
         Form1_abTabLoadAscFileName(3) = HexFN 'Load Combo box - File dropdown list..
 
-        Dim nByte2Write As Integer
         Dim nSegIdx As Integer
         Dim nSegDataSize As Integer
 
         Dim sDisplay As String
 
         Dim nSegStartAddr As Integer
-        Dim nSegEndAddr As Integer
 
         Dim nAddrRangeStart As Integer
         Dim nAddrRangeEnd As Integer
