@@ -18,7 +18,7 @@ Partial Public Class Form1
         ' Operator positions are taken after the placeholders are replaced with values, so they
         ' index the formula that is cut. Only one shift or modulo is handled, checked in the
         ' order >>, <<, %. For example, "8 >> 2" gives 2 and "17 % 5" gives 2.
-        UpdateOperandValue(formula)              'Substitute the Operand with variable name
+        UpdateOperandValue(formula)              'Substitute each @Vnn with the variable's value
         rightBitShiftPos = InStr(1, formula, ">>")
         leftBitShiftPos = InStr(1, formula, "<<")
         moduloPos = InStr(1, formula, "%")

@@ -122,8 +122,8 @@ Partial Public Class Form1
         Dim PauseTime2 As String
 
         LineConvertHexToDec(D) 'convert any hex -> dec
-        If Not UpdateFormulaStr(D) Then Return 0 'convert any variable name -> value
-        UpdateOperandValue(D) 'expand variable pseudo name -> @Vnn
+        If Not UpdateFormulaStr(D) Then Return 0 'convert any variable name -> @Vnn
+        UpdateOperandValue(D) 'replace each @Vnn with the variable's value
         PauseTime2 = MathCheckIfThenElse(D) 'returning a pause time in millisec
         If PauseTime2 = "" Then Return 0 'a false IF without ELSE, or a syntax warning: no pause
         PauseTime1 = Convert.ToInt32(PauseTime2)
